@@ -64,7 +64,7 @@ Module Allgemeines
     Public basePath As String
 
     ' Variablen für INI-Datei 
-    Public objINIXML As Xml.XmlDocument
+    Public objINIXML As System.Xml.XmlDocument
     Public user As String
     Public password As String
     Public register As String
@@ -74,11 +74,11 @@ Module Allgemeines
     Public nodecimalplaces As Short
 
     ' Klasse Variable
-    Public bevelgear As ClBevelgear
-    Public gear As ClGear
-    Public shaft As ClShaft
-    Public profil As ClProfil
-    Public hirth As ClHirth
+    Public bevelgear As New ClBevelgear
+    Public gear As New ClGear
+    Public shaft As New ClShaft
+    Public profil As New ClProfil
+    Public hirth As New ClHirth
 
     ' Variable für Registrierung
     Public xPathNavigator As System.Xml.XPath.XPathNavigator
@@ -181,6 +181,21 @@ Module Allgemeines
         Return d
 
     End Function
+
+    ''' <summary>
+    ''' Titles and texts in the current language; the TBK variant has its own.
+    ''' </summary>
+    Public Sub SetTitles()
+        If Allgemeines.tbkVersion Then
+            Allgemeines.plugInTitle = Allgemeines.lang.getText("title_TBK")
+            Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline_TBK")
+            Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror_TBK")
+        Else
+            Allgemeines.plugInTitle = Allgemeines.lang.getText("title_eAssistant")
+            Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline")
+            Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror")
+        End If
+    End Sub
 
     Public Function Pi() As Double
         ' 4 * atan(1) = pi, since atan(1) = pi/4.

@@ -197,16 +197,8 @@ Public Class SolidKissSE
 
             ' The TBK variant uses its own titles and texts and never calls InitJava. The other
             ' variant calls InitJava only when startEAssistantWithURL is off.
-            If Allgemeines.tbkVersion Then
-                Allgemeines.plugInTitle = Allgemeines.lang.getText("title_TBK")
-                Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline_TBK")
-                Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror_TBK")
-            Else
-                Allgemeines.plugInTitle = Allgemeines.lang.getText("title_eAssistant")
-                Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline")
-                Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror")
-                If Not (Allgemeines.startEAssistantWithURL) Then InitJava()
-            End If
+            Allgemeines.SetTitles()
+            If Not Allgemeines.tbkVersion And Not (Allgemeines.startEAssistantWithURL) Then InitJava()
 
             boolnotfirst = True
 
@@ -674,25 +666,25 @@ Public Class SolidKissSE
 
 
     ''' <summary>
-    ''' Releases the three COM references taken in OnConnection and sets each to Nothing, so a
-    ''' repeated call skips them. The logout block below does not depend on m_Commands, so it also
+    ''' Releases the three references taken in OnConnection (the COM ones through the marshaller) and
+    ''' sets each to Nothing, so a repeated call skips them. The logout block below does not depend on m_Commands, so it also
     ''' runs when the connection stopped early.
     ''' </summary>
     Public Sub OnDisconnection(ByVal DisconnectMode As SolidEdgeFramework.SeDisconnectMode) Implements SolidEdgeFramework.ISolidEdgeAddIn.OnDisconnection
 
         If m_Commands IsNot Nothing Then
             If Not (m_Commands.m_SEapp Is Nothing) Then
-                Call Marshal.ReleaseComObject(m_Commands.m_SEapp)
+                If Marshal.IsComObject(m_Commands.m_SEapp) Then Call Marshal.ReleaseComObject(m_Commands.m_SEapp)
                 m_Commands.m_SEapp = Nothing
             End If
 
             If Not (m_Commands.m_myAddIn Is Nothing) Then
-                Call Marshal.ReleaseComObject(m_Commands.m_myAddIn)
+                If Marshal.IsComObject(m_Commands.m_myAddIn) Then Call Marshal.ReleaseComObject(m_Commands.m_myAddIn)
                 m_Commands.m_myAddIn = Nothing
             End If
 
             If Not (m_Commands.m_addinEvents Is Nothing) Then
-                Call Marshal.ReleaseComObject(m_Commands.m_addinEvents)
+                If Marshal.IsComObject(m_Commands.m_addinEvents) Then Call Marshal.ReleaseComObject(m_Commands.m_addinEvents)
                 m_Commands.m_addinEvents = Nothing
             End If
         End If

@@ -1,0 +1,232 @@
+' Stand-in for the CAD host program. It registers the add-in, creates it by its ProgId as the host
+' does, connects it with an Application and an AddIn, connects it to the four environments and
+' prints the menus it was given; then every typed command ID raises OnCommandUpdateUI and OnCommand.
+' Dialogs the add-in opens are printed, and the next typed line answers them through their buttons.
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+Imports SolidEdgeFramework
+
+Public Class Host
+
+    Public Const ProgId As String = "SKNGSE.SolidKissSE"
+    Public Shared ReadOnly Environments As String() = {
+        "{26618395-09D6-11d1-BA07-080036230602}", "{26618396-09D6-11d1-BA07-080036230602}",
+        "{D9B0BB85-3A6C-4086-A0BB-88A1AAD57A58}", "{08244193-B78D-11d2-9216-00C04F79BE98}"}
+
+    Public ReadOnly Application As New Application
+    Public ReadOnly AddIn As New AddIn
+    Public AddInType As Type
+    Public Instance As ISolidEdgeAddIn
+
+    Public Sub New(ByVal version As String)
+        Application.Version = version
+    End Sub
+
+    ''' <summary>The class whose ProgId matches, among the assemblies loaded, then those beside the host.</summary>
+    Public Shared Function FindByProgId(ByVal name As String) As Type
+        Dim found As Type = FindIn(AppDomain.CurrentDomain.GetAssemblies(), name)
+        If found IsNot Nothing Then Return found
+        Dim files As New List(Of Assembly)
+        For Each file As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll")
+            Try
+                files.Add(Assembly.LoadFrom(file))
+            Catch ex As Exception
+            End Try
+        Next
+        Return FindIn(files, name)
+    End Function
+
+    Private Shared Function FindIn(ByVal assemblies As IEnumerable(Of Assembly), ByVal name As String) As Type
+        For Each a As Assembly In assemblies
+            Dim types As Type()
+            Try
+                types = a.GetTypes()
+            Catch ex As Exception
+                Continue For
+            End Try
+            For Each t As Type In types
+                Dim id = t.GetCustomAttribute(Of ProgIdAttribute)()
+                If id IsNot Nothing AndAlso id.Value = name Then Return t
+            Next
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Calls the add-in's method that carries the attribute, as registration does.</summary>
+    Private Sub CallRegistration(ByVal attribute As Type)
+        For Each m As MethodInfo In AddInType.GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
+            If m.IsDefined(attribute, False) Then m.Invoke(Nothing, {AddInType})
+        Next
+    End Sub
+
+    Public Sub Register()
+        AddInType = FindByProgId(ProgId)
+        CallRegistration(GetType(ComRegisterFunctionAttribute))
+    End Sub
+
+    Public Sub Unregister()
+        CallRegistration(GetType(ComUnregisterFunctionAttribute))
+    End Sub
+
+    Public Function RegistryKey() As String
+        Return "CLSID\{" + AddInType.GUID.ToString + "}"
+    End Function
+
+    Public Sub Connect()
+        Instance = Activator.CreateInstance(AddInType)
+        Instance.OnConnection(Application, SeConnectMode.seConnectAtStartup, AddIn)
+        For Each catid As String In Environments
+            Instance.OnConnectToEnvironment(catid, Nothing, True)
+        Next
+    End Sub
+
+    ''' <summary>Raises the command as the host does when the user chooses it; gives the entry's flags.</summary>
+    Public Function RunCommand(ByVal id As Integer) As Integer
+        Dim flags As Integer = AddIn.AddInEvents.RaiseCommandUpdateUI(id)
+        AddIn.AddInEvents.RaiseCommand(id)
+        Return flags
+    End Function
+
+    Public Sub Disconnect()
+        Instance.OnDisconnection(SeDisconnectMode.seDisconnectAtShutdown)
+    End Sub
+
+    ''' <summary>The open modal dialog, if any.</summary>
+    Public Shared Function OpenDialog() As Form
+        For Each f As Form In System.Windows.Forms.Application.OpenForms
+            If f.Modal Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The text a dialog shows: its labels, or the message of a message box.</summary>
+    Public Shared Function DialogText(ByVal dialog As Form) As String
+        Dim field As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If field IsNot Nothing Then Return field.GetValue(dialog)
+        Return String.Join(" | ", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Label Select c.Text)
+    End Function
+
+    ''' <summary>Clicks the dialog's button with that text; False where it has none.</summary>
+    Public Shared Function Answer(ByVal dialog As Form, ByVal buttonText As String) As Boolean
+        For Each c As Control In dialog.Controls
+            If TypeOf c Is Button AndAlso String.Equals(c.Text.Replace("&", ""), buttonText, StringComparison.OrdinalIgnoreCase) Then
+                CType(c, Button).PerformClick()
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    Public Shared Function Buttons(ByVal dialog As Form) As String
+        Return String.Join("/", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Button Select c.Text.Replace("&", ""))
+    End Function
+
+End Class
+
+Module Program
+
+    Private host As Host
+    Private ui As Control
+    Private shownDialog As Form
+    ''' <summary>Set when the host waits for a typed line: a command has ended or a dialog is open.</summary>
+    Private ReadOnly ready As New Threading.AutoResetEvent(False)
+
+    Sub Main(ByVal args As String())
+        host = New Host(If(args.Length > 0, args(0), "226.00.00.00"))
+        host.Register()
+        Console.WriteLine("registered " + host.AddInType.FullName + ": HKCR\" + host.RegistryKey() + " " +
+                          If(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(host.RegistryKey()) IsNot Nothing, "present", "missing"))
+        ui = New Control
+        ui.CreateControl()
+        Dim watch As New Timer With {.Interval = 100}
+        AddHandler watch.Tick, AddressOf ShowDialog
+        watch.Start()
+        Dim reader As New Threading.Thread(AddressOf ReadLines) With {.IsBackground = True}
+        reader.Start()
+        host.Connect()
+        Console.WriteLine("connected: " + If(host.AddIn.Description, "(no description)").Trim() + ", visible " + CStr(host.AddIn.Visible))
+        PrintMenus()
+        ready.Set()
+        System.Windows.Forms.Application.Run()
+    End Sub
+
+    Private Sub PrintMenus()
+        Dim previous As String() = Nothing
+        For Each catid As String In Host.Environments
+            If Not host.AddIn.Menus.ContainsKey(catid) Then
+                Console.WriteLine("environment " + catid + ": no commands")
+                Continue For
+            End If
+            Dim menu = host.AddIn.Menus(catid)
+            Console.WriteLine("environment " + catid + ": " + menu.Key + ", " + CStr(menu.Value.Length) + " commands")
+            If previous IsNot Nothing AndAlso previous.SequenceEqual(menu.Value) Then
+                Console.WriteLine("  (the same as above)")
+            Else
+                For i As Integer = 0 To menu.Value.Length - 1
+                    Dim parts As String() = If(menu.Value(i), "").Split(ControlChars.Lf)
+                    Console.WriteLine("  " + CStr(i + 1) + ": " + If(parts.Length > 1, parts(1), "(none)"))
+                Next
+            End If
+            previous = menu.Value
+        Next
+    End Sub
+
+    Private Sub ReadLines()
+        ready.WaitOne()
+        Dim line As String = Console.ReadLine()
+        Do While line IsNot Nothing
+            Dim typed As String = line.Trim()
+            ui.BeginInvoke(Sub() Handle(typed))
+            ready.WaitOne()
+            line = Console.ReadLine()
+        Loop
+        ui.BeginInvoke(Sub() Handle("quit"))
+    End Sub
+
+    ''' <summary>Prints a dialog once, when it opens.</summary>
+    Private Sub ShowDialog(ByVal sender As Object, ByVal e As EventArgs)
+        Dim dialog As Form = Host.OpenDialog()
+        If dialog IsNot Nothing AndAlso dialog IsNot shownDialog Then
+            shownDialog = dialog
+            Console.WriteLine("[dialog] " + dialog.Text + ": " + Host.DialogText(dialog) + " [" + Host.Buttons(dialog) + "]")
+            ready.Set()
+        End If
+    End Sub
+
+    Private Sub Handle(ByVal typed As String)
+        Dim dialog As Form = Host.OpenDialog()
+        If dialog IsNot Nothing Then
+            ShowDialog(Nothing, Nothing)
+            If Not Host.Answer(dialog, typed) Then
+                Console.WriteLine("answer with one of: " + Host.Buttons(dialog))
+                ready.Set()
+            End If
+            Return
+        End If
+        RunLine(typed)
+        ready.Set()
+    End Sub
+
+    Private Sub RunLine(ByVal typed As String)
+        If typed = "" Then Return
+        If typed = "quit" Then
+            host.Disconnect()
+            host.Unregister()
+            Console.WriteLine("unregistered: HKCR\" + host.RegistryKey() + " " +
+                              If(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(host.RegistryKey()) IsNot Nothing, "present", "missing"))
+            System.Windows.Forms.Application.Exit()
+        ElseIf typed = "menus" Then
+            For Each catid As String In Host.Environments
+                host.Instance.OnConnectToEnvironment(catid, Nothing, False)
+            Next
+            PrintMenus()
+        ElseIf IsNumeric(typed) Then
+            Dim flags As Integer = host.RunCommand(CInt(typed))
+            Console.WriteLine("command " + typed + " done (menu flags " + CStr(flags) + ")")
+        Else
+            Console.WriteLine("type a command ID, menus or quit")
+        End If
+    End Sub
+
+End Module
