@@ -165,7 +165,8 @@ Module Program
             Else
                 For i As Integer = 0 To menu.Value.Length - 1
                     Dim parts As String() = If(menu.Value(i), "").Split(ControlChars.Lf)
-                    Console.WriteLine("  " + CStr(i + 1) + ": " + If(parts.Length > 1, parts(1), "(none)"))
+                    Dim checked As Boolean = host.AddIn.AddInEvents.RaiseCommandUpdateUI(i + 1) = 3
+                    Console.WriteLine("  " + CStr(i + 1) + ": " + If(parts.Length > 1, parts(1), "(none)") + If(checked, " (checked)", ""))
                 Next
             End If
             previous = menu.Value
@@ -181,7 +182,16 @@ Module Program
             ready.WaitOne()
             line = Console.ReadLine()
         Loop
-        ui.BeginInvoke(Sub() Handle("quit"))
+        ui.BeginInvoke(Sub() EndOfInput())
+    End Sub
+
+    ''' <summary>The input has ended: quit, or leave where a dialog is still waiting for its answer.</summary>
+    Private Sub EndOfInput()
+        If Host.OpenDialog() IsNot Nothing Then
+            Console.WriteLine("input ended with a dialog open")
+            Environment.Exit(1)
+        End If
+        RunLine("quit")
     End Sub
 
     ''' <summary>Prints a dialog once, when it opens.</summary>
