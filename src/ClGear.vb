@@ -19,6 +19,12 @@ Public Class ClGear
     Public FL2array As Point3D()
     Public FL2length As Integer
     Public StartKonstruierteEvolvente As Point3D
+    ' Face width, lead of the helix (0: spur), cutter radius and run-out (0: none), pitch of a rack; mm.
+    Public b As Double
+    Public helPitch As Double
+    Public fraeserRadius As Double
+    Public auslauf As Double
+    Public p As Double
 
     ''' <summary>
     ''' Takes the values of gear number index; False where the calculation lacks that gear or one of
@@ -43,6 +49,11 @@ Public Class ClGear
         KK1array = XML.GetPoints(part, "KK1")
         KK2array = XML.GetPoints(part, "KK2")
         KK = KK1array IsNot Nothing And KK2array IsNot Nothing
+        b = If(XML.GetValue(part, "b"), 0)
+        helPitch = If(XML.GetValue(part, "helPitch"), 0)
+        fraeserRadius = If(XML.GetValue(part, "fraeserRadius"), 0)
+        auslauf = If(XML.GetValue(part, "auslauf"), 0)
+        p = If(XML.GetValue(part, "p"), 0)
         Dim start As Point3D() = XML.GetPoints(part, "StartKonstruierteEvolvente")
         If start IsNot Nothing AndAlso start.Length > 0 Then StartKonstruierteEvolvente = start(0)
         Return True

@@ -137,9 +137,9 @@ Module OffsetSplines
                 If richtungsArray(0) = 0 Then
                     If o_schraeg Then
                         pfadArray(i, richtungsArray(1)) += (ugPhi * Math.Sin(((360 / (helPitch * 1000) * i)) * Math.PI / 180))
-                        pfadArray(i, richtungsArray(2)) += (ugPhi * Math.Sin(((360 / (helPitch * 1000) * i)) * Math.PI / 180))
+                        pfadArray(i, richtungsArray(2)) += (ugPhi * Math.Cos(((360 / (helPitch * 1000) * i)) * Math.PI / 180))
                     Else
-                        pfadArray(i, richtungsArray(1)) += (ugPhi * Math.Cos(((360 / (helPitch * 1000) * i) * -1) * Math.PI / 180))
+                        pfadArray(i, richtungsArray(1)) += (ugPhi * Math.Sin(((360 / (helPitch * 1000) * i) * -1) * Math.PI / 180))
                         pfadArray(i, richtungsArray(2)) += (ugPhi * Math.Cos(((360 / (helPitch * 1000) * i) * -1) * Math.PI / 180))
                     End If
                 ElseIf richtungsArray(0) = 1 Then

@@ -206,6 +206,7 @@ Public Class SolidKissSE
             m_Commands = New Commands
 
             m_Commands.m_SEapp = Application
+            SE.objApp = Application
 
             Dim versions As String
 

@@ -76,6 +76,21 @@ Namespace SolidEdgeFramework
     Public Class Application
         Public Property Version As String
         Public Property ActiveDocument As Object
+        Public ReadOnly Property Documents As New Documents(Me)
+    End Class
+
+    Public Class Documents
+        Inherits SolidEdgePart.HostCollection(Of Object)
+        Private ReadOnly app As Application
+        Public Sub New(ByVal app As Application)
+            Me.app = app
+        End Sub
+        ''' <summary>A new document of the kind the ProgId names; it becomes the active one.</summary>
+        Public Function Add(ByVal progId As String) As Object
+            If progId <> "SolidEdge.PartDocument" Then Throw New ArgumentException("no document kind " + progId)
+            app.ActiveDocument = Keep(New SolidEdgePart.PartDocument("Part" & (Count + 1)))
+            Return app.ActiveDocument
+        End Function
     End Class
 
 End Namespace
@@ -150,9 +165,84 @@ Namespace SolidEdgePart
     End Class
 
     Public Class PartDocument
+        Public ReadOnly Property Name As String
         Public ReadOnly Property Constructions As New Constructions
         Public ReadOnly Property RefPlanes As New RefPlanes
         Public ReadOnly Property ProfileSets As New ProfileSets
+        Public ReadOnly Property Models As New Models
+        Public ReadOnly Property AttributeSets As New AttributeSets
+        ''' <summary>A new part holds the three base planes: xy (the axis of round parts is z), yz and xz.</summary>
+        Public Sub New(ByVal name As String)
+            Me.Name = name
+            For Each plane In {"xy", "yz", "xz"}
+                RefPlanes.Keep(New RefPlane With {.Name = plane})
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>Named sets of named values that a document keeps for an add-in.</summary>
+    Public Class AttributeSets
+        Private ReadOnly sets As New Dictionary(Of String, AttributeSet)
+        Public Function Add(ByVal name As String) As AttributeSet
+            sets(name) = New AttributeSet
+            Return sets(name)
+        End Function
+        ''' <summary>Nothing where the document has no set of that name.</summary>
+        Default Public ReadOnly Property Item(ByVal name As String) As AttributeSet
+            Get
+                Dim found As AttributeSet = Nothing
+                sets.TryGetValue(name, found)
+                Return found
+            End Get
+        End Property
+    End Class
+
+    Public Class AttributeSet
+        Inherits Dictionary(Of String, String)
+    End Class
+
+    Public Class Models
+        Inherits HostCollection(Of Model)
+        Public Function AddFiniteExtrudedProtrusion(ByVal profile As Profile, ByVal distance As Double) As Model
+            Return Keep(New Model(New Feature With {.Kind = "ExtrudedProtrusion", .Profiles = {profile}, .Value = distance}))
+        End Function
+        ''' <summary>Revolves the profile about its plane's vertical axis.</summary>
+        Public Function AddFiniteRevolvedProtrusion(ByVal profile As Profile, ByVal angle As Double) As Model
+            Return Keep(New Model(New Feature With {.Kind = "RevolvedProtrusion", .Profiles = {profile}, .Value = angle}))
+        End Function
+    End Class
+
+    ''' <summary>A solid: its base feature, then the cutouts and patterns made on it, in order.</summary>
+    Public Class Model
+        Public ReadOnly Property Features As New HostCollection(Of Feature)
+        Public Sub New(ByVal base As Feature)
+            Features.Keep(base)
+        End Sub
+        Public Function AddExtrudedCutout(ByVal profile As Profile, ByVal distance As Double) As Feature
+            Return Features.Keep(New Feature With {.Kind = "ExtrudedCutout", .Profiles = {profile}, .Value = distance})
+        End Function
+        ''' <summary>A cutout lofted through the profiles in order, along the guide curves.</summary>
+        Public Function AddLoftedCutout(ByVal profiles As Profile(), ByVal guides As KeyPointCurve()) As Feature
+            Return Features.Keep(New Feature With {.Kind = "LoftedCutout", .Profiles = profiles, .Guides = guides})
+        End Function
+        ''' <summary>count copies of the features round the z axis, evenly over 360 degrees.</summary>
+        Public Function AddCircularPattern(ByVal patterned As Feature(), ByVal count As Integer) As Feature
+            Return Features.Keep(New Feature With {.Kind = "CircularPattern", .Patterned = patterned, .Count = count, .Value = 360})
+        End Function
+        ''' <summary>count copies of the features along x, spacing apart.</summary>
+        Public Function AddLinearPattern(ByVal patterned As Feature(), ByVal count As Integer, ByVal spacing As Double) As Feature
+            Return Features.Keep(New Feature With {.Kind = "LinearPattern", .Patterned = patterned, .Count = count, .Value = spacing})
+        End Function
+    End Class
+
+    Public Class Feature
+        Public Property Kind As String
+        Public Property Profiles As Profile() = {}
+        Public Property Guides As KeyPointCurve() = {}
+        Public Property Patterned As Feature() = {}
+        Public Property Count As Integer
+        ''' <summary>Distance (m) of an extrusion, angle (degrees) of a revolution or pattern, spacing (m) of a linear pattern.</summary>
+        Public Property Value As Double
     End Class
 
     Public Class Constructions
@@ -189,6 +279,7 @@ Namespace SolidEdgePart
     End Class
 
     Public Class RefPlane
+        Public Property Name As String = "plane"
         Public Property Visible As Boolean = True
     End Class
 
@@ -215,8 +306,10 @@ Namespace SolidEdgePart
     ''' </summary>
     Public Class Profile
         Public ReadOnly Property Plane As RefPlane
-        Public ReadOnly Property Lines2d As New HostCollection(Of Curve2d)
+        Public ReadOnly Property Lines2d As New Lines2d
         Public ReadOnly Property BSplineCurves2d As New HostCollection(Of Curve2d)
+        Public ReadOnly Property Circles2d As New Circles2d
+        Public ReadOnly Property Arcs2d As New Arcs2d
         Public ReadOnly Property Relations2d As New Relations2d
         Public Sub New(ByVal plane As RefPlane)
             Me.Plane = plane
@@ -228,6 +321,30 @@ Namespace SolidEdgePart
                 BSplineCurves2d.Keep(New Curve2d(edge.Points))
             End If
         End Sub
+    End Class
+
+    Public Class Lines2d
+        Inherits HostCollection(Of Curve2d)
+        Public Function AddBy2Points(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Curve2d
+            Return Keep(New Curve2d({x1, y1, 0, x2, y2, 0}))
+        End Function
+    End Class
+
+    Public Class Circles2d
+        Inherits HostCollection(Of Double())
+        ''' <summary>Kept as x, y, radius.</summary>
+        Public Function AddByCenterRadius(ByVal x As Double, ByVal y As Double, ByVal radius As Double) As Double()
+            Return Keep({x, y, radius})
+        End Function
+    End Class
+
+    Public Class Arcs2d
+        Inherits HostCollection(Of Double())
+        ''' <summary>Kept as centre, start and end point (counterclockwise from start to end).</summary>
+        Public Function AddByCenterStartEnd(ByVal xCenter As Double, ByVal yCenter As Double, ByVal xStart As Double, ByVal yStart As Double,
+                                           ByVal xEnd As Double, ByVal yEnd As Double) As Double()
+            Return Keep({xCenter, yCenter, xStart, yStart, xEnd, yEnd})
+        End Function
     End Class
 
     Public Class Curve2d

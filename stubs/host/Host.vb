@@ -118,6 +118,45 @@ Public Class Host
         Return False
     End Function
 
+    Private Shared Function Mm(ByVal meters As Double) As String
+        Return Math.Round(meters * 1000, 3).ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    Private Shared Function DescribeProfile(ByVal profile As SolidEdgePart.Profile) As String
+        Dim parts As New List(Of String)
+        For Each circle As Double() In profile.Circles2d
+            parts.Add("circle r=" + Mm(circle(2)))
+        Next
+        If profile.Lines2d.Count > 0 Then parts.Add(CStr(profile.Lines2d.Count) + " lines")
+        If profile.Arcs2d.Count > 0 Then parts.Add(CStr(profile.Arcs2d.Count) + " arcs")
+        If profile.BSplineCurves2d.Count > 0 Then
+            parts.Add(CStr(profile.BSplineCurves2d.Count) + " B-splines of " +
+                      String.Join("/", From c In profile.BSplineCurves2d Select CStr(c.NodeCount)) + " points")
+        End If
+        Return String.Join(", ", parts)
+    End Function
+
+    ''' <summary>What a part document holds: its models' features and the add-in's attributes.</summary>
+    Public Shared Function Describe(ByVal doc As SolidEdgePart.PartDocument) As String
+        Dim text As New Text.StringBuilder("document " + doc.Name)
+        Dim calculation = doc.AttributeSets("galbedor")
+        If calculation IsNot Nothing Then text.Append(" (calculation " + calculation("calcType") + ", part " + calculation("index") + ")")
+        For Each model In doc.Models
+            For Each f In model.Features
+                text.AppendLine().Append("  " + f.Kind)
+                Select Case f.Kind
+                    Case "ExtrudedProtrusion", "ExtrudedCutout" : text.Append(" " + Mm(f.Value) + " mm")
+                    Case "RevolvedProtrusion" : text.Append(" " + CStr(f.Value) + " degrees")
+                    Case "CircularPattern" : text.Append(" of " + CStr(f.Patterned.Length) + " features, " + CStr(f.Count) + " times round the axis")
+                    Case "LinearPattern" : text.Append(" of " + CStr(f.Patterned.Length) + " features, " + CStr(f.Count) + " times " + Mm(f.Value) + " mm apart")
+                    Case "LoftedCutout" : text.Append(" through " + CStr(f.Profiles.Length) + " profiles along " + CStr(f.Guides.Length) + " guides")
+                End Select
+                If f.Profiles.Length > 0 Then text.Append(": " + DescribeProfile(f.Profiles(0)))
+            Next
+        Next
+        Return text.ToString()
+    End Function
+
     Public Shared Function Buttons(ByVal dialog As Form) As String
         Return String.Join("/", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Button Select c.Text.Replace("&", ""))
     End Function
@@ -214,7 +253,11 @@ Module Program
             End If
             Return
         End If
-        RunLine(typed)
+        Try
+            RunLine(typed)
+        Catch ex As Exception
+            Console.WriteLine("failed: " + ex.ToString())
+        End Try
         ready.Set()
     End Sub
 
@@ -232,8 +275,10 @@ Module Program
             Next
             PrintMenus()
         ElseIf IsNumeric(typed) Then
+            Dim before As Object = host.Application.ActiveDocument
             Dim flags As Integer = host.RunCommand(CInt(typed))
             Console.WriteLine("command " + typed + " done (menu flags " + CStr(flags) + ")")
+            If host.Application.ActiveDocument IsNot before Then Console.WriteLine(Host.Describe(host.Application.ActiveDocument))
         Else
             Console.WriteLine("type a command ID, menus or quit")
         End If

@@ -54,12 +54,12 @@ Public Class PartDataFileTests
         Assert.Equal(19.6, profil.contour(2, 1))
         Assert.Equal(25.0, profil.b)
 
-        WriteCalculation("<BevelGearPair><Part index=""1""><z>17</z><d_ae>60.2</d_ae><delta>26.5</delta><b>12</b></Part></BevelGearPair>")
+        WriteCalculation("<BevelGearPair><Part index=""1""><z>17</z><d_ae>60.2</d_ae><delta>26.5</delta><b>12</b><h>4.4</h></Part></BevelGearPair>")
         Assert.True(PartDataFile("BevelGearPair", 1))
         Assert.Equal(17, bevelgear.z)
         Assert.Equal(26.5, bevelgear.delta)
 
-        WriteCalculation("<Hirth><Part index=""2""><z>24</z><d_a>80</d_a><d_i>60</d_i><h>3.2</h></Part></Hirth>")
+        WriteCalculation("<Hirth><Part index=""2""><z>24</z><d_a>80</d_a><d_i>60</d_i><h>3.2</h><b>15</b></Part></Hirth>")
         Assert.True(PartDataFile("Hirth", 2))
         Assert.Equal(24, hirth.z)
         Assert.Equal(3.2, hirth.h)
