@@ -66,6 +66,16 @@ Module XML
         objINIXML.Save(SettingsFile())
     End Sub
 
+    ''' <summary>Saves the account of the user settings, and takes it for the next login.</summary>
+    Public Sub SetUserData(ByVal newUser As String, ByVal newPassword As String)
+        user = newUser
+        password = newPassword
+        earegistered = True
+        SetSetting("user", user)
+        SetSetting("password", password)
+        objINIXML.Save(SettingsFile())
+    End Sub
+
     ''' <summary>False where the option could not be saved.</summary>
     Public Function SetManufactoringdataOptions(ByVal show As Boolean) As Boolean
         Try

@@ -107,15 +107,24 @@ Public Class Host
         Return String.Join(" | ", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Label Select c.Text)
     End Function
 
-    ''' <summary>Clicks the dialog's button with that text; False where it has none.</summary>
-    Public Shared Function Answer(ByVal dialog As Form, ByVal buttonText As String) As Boolean
+    ''' <summary>
+    ''' Clicks the dialog's button with that text. A dialog with a text box takes any other text into
+    ''' it and is confirmed; False where the dialog can take neither.
+    ''' </summary>
+    Public Shared Function Answer(ByVal dialog As Form, ByVal typed As String) As Boolean
+        If dialog.InvokeRequired Then Return dialog.Invoke(Function() Answer(dialog, typed))
+        Dim textBox As TextBox = Nothing
         For Each c As Control In dialog.Controls
-            If TypeOf c Is Button AndAlso String.Equals(c.Text.Replace("&", ""), buttonText, StringComparison.OrdinalIgnoreCase) Then
+            If TypeOf c Is Button AndAlso String.Equals(c.Text.Replace("&", ""), typed, StringComparison.OrdinalIgnoreCase) Then
                 CType(c, Button).PerformClick()
                 Return True
             End If
+            If TypeOf c Is TextBox Then textBox = c
         Next
-        Return False
+        If textBox Is Nothing Or dialog.AcceptButton Is Nothing Then Return False
+        textBox.Text = typed
+        dialog.AcceptButton.PerformClick()
+        Return True
     End Function
 
     Private Shared Function Mm(ByVal meters As Double) As String
@@ -164,6 +173,12 @@ Public Class Host
 End Class
 
 Module Program
+
+    ' What the user does with the calculation program's window (the native stand-in keeps it).
+    <DllImport("libTBKConnect64.so")> Private Sub stub_move_window(ByVal left As Integer, ByVal top As Integer, ByVal right As Integer, ByVal bottom As Integer)
+    End Sub
+    <DllImport("libTBKConnect64.so")> Private Sub stub_close_window()
+    End Sub
 
     Private host As Host
     Private ui As Control
@@ -274,13 +289,18 @@ Module Program
                 host.Instance.OnConnectToEnvironment(catid, Nothing, False)
             Next
             PrintMenus()
+        ElseIf typed.StartsWith("move ") Then
+            Dim edges As Integer() = typed.Substring(5).Split(" "c).Select(Function(v) CInt(v)).ToArray()
+            stub_move_window(edges(0), edges(1), edges(2), edges(3))
+        ElseIf typed = "close" Then
+            stub_close_window()
         ElseIf IsNumeric(typed) Then
             Dim before As Object = host.Application.ActiveDocument
             Dim flags As Integer = host.RunCommand(CInt(typed))
             Console.WriteLine("command " + typed + " done (menu flags " + CStr(flags) + ")")
             If host.Application.ActiveDocument IsNot before Then Console.WriteLine(Host.Describe(host.Application.ActiveDocument))
         Else
-            Console.WriteLine("type a command ID, menus or quit")
+            Console.WriteLine("type a command ID, menus, move left top right bottom, close or quit")
         End If
     End Sub
 

@@ -39,7 +39,8 @@ Friend Module HostDriver
 
     ''' <summary>
     ''' Runs action; each dialog it opens is recorded as "caption: text" and answered with the next
-    ''' of answers (OK where none is left).
+    ''' of answers (OK where none is left). Dialogs that come later, from work the action left
+    ''' running, are waited for until each answer is given.
     ''' </summary>
     Public Function WithDialogs(ByVal action As Action, ParamArray answers As String()) As List(Of String)
         Dim seen As New List(Of String)
@@ -56,6 +57,7 @@ Friend Module HostDriver
         timer.Start()
         Try
             action()
+            PumpUntil(Function() seen.Count >= answers.Length)
         Finally
             timer.Dispose()
         End Try
@@ -64,11 +66,38 @@ Friend Module HostDriver
 
     ''' <summary>A host of that version with the add-in registered and connected; the dialogs of the connection are answered.</summary>
     Public Function ConnectedHost(Optional ByVal version As String = "226.00.00.00", Optional ByRef dialogs As List(Of String) = Nothing) As SEHost.Host
+        ' The host's thread runs Windows Forms: what the add-in awaits comes back through its messages.
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim host As New SEHost.Host(version)
         host.Register()
         dialogs = WithDialogs(AddressOf host.Connect)
         Return host
     End Function
+
+    ''' <summary>Lets the host's messages run until the condition holds (at most 20 s).</summary>
+    Public Sub PumpUntil(ByVal condition As Func(Of Boolean))
+        Dim deadline As Date = Now.AddSeconds(20)
+        Do Until condition() OrElse Now > deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>As a newly started host: no session of the connection library is left from before.</summary>
+    Public Sub NewSession()
+        If galbedor.eaCreateRet = 0 Then
+            galbedor.TBK_ea_logout()
+            galbedor.TBK_destroy()
+        End If
+        galbedor.eaCreateRet = -1
+    End Sub
+
+    ''' <summary>A file of the connection library's accounts, named for the stand-in.</summary>
+    Public Sub SetAccounts(ByVal accounts As String)
+        Dim file As String = Path.GetTempFileName()
+        IO.File.WriteAllText(file, accounts)
+        Environment.SetEnvironmentVariable("TBK_ACCOUNTS", file)
+    End Sub
 
     ' What the connection library stand-in holds.
     <DllImport("libTBKConnect64.so")> Public Function stub_opened() As String
@@ -79,5 +108,11 @@ Friend Module HostDriver
     End Function
     <DllImport("libTBKConnect64.so")> Public Function TBK_destroy() As Integer
     End Function
+    <DllImport("libTBKConnect64.so")> Public Function stub_data() As String
+    End Function
+    <DllImport("libTBKConnect64.so")> Public Function TBK_getCurrentModuleName() As String
+    End Function
+    <DllImport("libTBKConnect64.so")> Public Sub stub_move_window(ByVal left As Integer, ByVal top As Integer, ByVal right As Integer, ByVal bottom As Integer)
+    End Sub
 
 End Module

@@ -110,9 +110,8 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub DisconnectLogsOutAndDestroysTheSessionThatWasCreated()
-        Dim accounts As String = Path.GetTempFileName()
-        File.WriteAllText(accounts, "anna secret" + vbLf)
-        Environment.SetEnvironmentVariable("TBK_ACCOUNTS", accounts)
+        SetAccounts("anna secret" + vbLf)
+        NewSession()
         WriteSettings("java/@home_path", MakeJavaHome(), "user", "anna", "password", "secret")
         Dim host As SEHost.Host = ConnectedHost()
         OpenEassistantModul2("shaft")
