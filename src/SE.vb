@@ -38,6 +38,11 @@ Module SE
             Exit Sub
         End If
 
+        If ManufacturingData.IsCommand(nCmdID) Then
+            ManufacturingData.Place(nCmdID)
+            Exit Sub
+        End If
+
         Select Case nCmdID
             Case 25
                 If Not tbkVersion Then AskUserData()
@@ -61,6 +66,8 @@ Module SE
                 NewPart.Create("HSJoint", nCmdID - 42)
             Case 76, 77
                 NewPart.Create("Hirth", nCmdID - 75)
+            Case 26
+                ManufacturingData.ShowOptions()
             Case 27
                 SetLanguage("german")
             Case 28

@@ -87,10 +87,80 @@ Namespace SolidEdgeFramework
         End Sub
         ''' <summary>A new document of the kind the ProgId names; it becomes the active one.</summary>
         Public Function Add(ByVal progId As String) As Object
-            If progId <> "SolidEdge.PartDocument" Then Throw New ArgumentException("no document kind " + progId)
-            app.ActiveDocument = Keep(New SolidEdgePart.PartDocument("Part" & (Count + 1)))
+            Select Case progId
+                Case "SolidEdge.PartDocument"
+                    app.ActiveDocument = Keep(New SolidEdgePart.PartDocument("Part" & (Count + 1)))
+                Case "SolidEdge.DraftDocument"
+                    app.ActiveDocument = Keep(New SolidEdgeDraft.DraftDocument("Draft" & (Count + 1)))
+                Case Else
+                    Throw New ArgumentException("no document kind " + progId)
+            End Select
             Return app.ActiveDocument
         End Function
+    End Class
+
+End Namespace
+
+Namespace SolidEdgeDraft
+
+    ''' <summary>A drawing: one sheet, and what the user has selected on it.</summary>
+    Public Class DraftDocument
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property ActiveSheet As New Sheet
+        Public ReadOnly Property SelectSet As New SolidEdgePart.HostCollection(Of Object)
+        Public Sub New(ByVal name As String)
+            Me.Name = name
+        End Sub
+    End Class
+
+    Public Class Sheet
+        Public ReadOnly Property DrawingViews As New DrawingViews
+        Public ReadOnly Property Tables As New Tables
+    End Class
+
+    Public Class DrawingViews
+        Inherits SolidEdgePart.HostCollection(Of DrawingView)
+        Public Function AddPartView(ByVal part As SolidEdgePart.PartDocument) As DrawingView
+            Return Keep(New DrawingView With {.ModelLink = part})
+        End Function
+    End Class
+
+    ''' <summary>A view of a part on the sheet; ModelLink is the part it shows.</summary>
+    Public Class DrawingView
+        Public Property ModelLink As SolidEdgePart.PartDocument
+    End Class
+
+    Public Class Tables
+        Inherits SolidEdgePart.HostCollection(Of Table)
+        Public Function Add(ByVal rows As Integer, ByVal columns As Integer) As Table
+            Return Keep(New Table(rows, columns))
+        End Function
+    End Class
+
+    ''' <summary>A table of text cells, counted from 1.</summary>
+    Public Class Table
+        Private ReadOnly cells As String(,)
+        Public Sub New(ByVal rows As Integer, ByVal columns As Integer)
+            ReDim cells(rows - 1, columns - 1)
+        End Sub
+        Public ReadOnly Property Rows As Integer
+            Get
+                Return cells.GetLength(0)
+            End Get
+        End Property
+        Public ReadOnly Property Columns As Integer
+            Get
+                Return cells.GetLength(1)
+            End Get
+        End Property
+        Public Property Cell(ByVal row As Integer, ByVal column As Integer) As String
+            Get
+                Return cells(row - 1, column - 1)
+            End Get
+            Set(ByVal value As String)
+                cells(row - 1, column - 1) = value
+            End Set
+        End Property
     End Class
 
 End Namespace

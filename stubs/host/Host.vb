@@ -107,24 +107,44 @@ Public Class Host
         Return String.Join(" | ", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Label Select c.Text)
     End Function
 
+    Public Enum Answered
+        No
+        Closes
+        StaysOpen
+    End Enum
+
     ''' <summary>
-    ''' Clicks the dialog's button with that text. A dialog with a text box takes any other text into
-    ''' it and is confirmed; False where the dialog can take neither.
+    ''' Clicks the dialog's button with that text, toggles its check box or chooses its list entry of
+    ''' that text (the dialog stays open). A dialog with a text box takes any other text into it and is
+    ''' confirmed.
     ''' </summary>
-    Public Shared Function Answer(ByVal dialog As Form, ByVal typed As String) As Boolean
+    Public Shared Function Answer(ByVal dialog As Form, ByVal typed As String) As Answered
         If dialog.InvokeRequired Then Return dialog.Invoke(Function() Answer(dialog, typed))
         Dim textBox As TextBox = Nothing
         For Each c As Control In dialog.Controls
             If TypeOf c Is Button AndAlso String.Equals(c.Text.Replace("&", ""), typed, StringComparison.OrdinalIgnoreCase) Then
                 CType(c, Button).PerformClick()
-                Return True
+                Return Answered.Closes
+            End If
+            If TypeOf c Is CheckBox AndAlso c.Text = typed Then
+                CType(c, CheckBox).Checked = Not CType(c, CheckBox).Checked
+                Return Answered.StaysOpen
+            End If
+            If TypeOf c Is ComboBox Then
+                Dim list As ComboBox = c
+                For Each item In list.Items
+                    If item.ToString() = typed Then
+                        list.SelectedItem = item
+                        Return Answered.StaysOpen
+                    End If
+                Next
             End If
             If TypeOf c Is TextBox Then textBox = c
         Next
-        If textBox Is Nothing Or dialog.AcceptButton Is Nothing Then Return False
+        If textBox Is Nothing Or dialog.AcceptButton Is Nothing Then Return Answered.No
         textBox.Text = typed
         dialog.AcceptButton.PerformClick()
-        Return True
+        Return Answered.Closes
     End Function
 
     Private Shared Function Mm(ByVal meters As Double) As String
@@ -166,8 +186,36 @@ Public Class Host
         Return text.ToString()
     End Function
 
+    ''' <summary>A new drawing; where there is a part, a view of it, selected.</summary>
+    Public Function NewDraft() As SolidEdgeDraft.DraftDocument
+        Dim part As SolidEdgePart.PartDocument = TryCast(Application.ActiveDocument, SolidEdgePart.PartDocument)
+        If part Is Nothing Then part = Application.Documents.OfType(Of SolidEdgePart.PartDocument)().LastOrDefault()
+        Dim draft As SolidEdgeDraft.DraftDocument = Application.Documents.Add("SolidEdge.DraftDocument")
+        If part IsNot Nothing Then draft.SelectSet.Keep(draft.ActiveSheet.DrawingViews.AddPartView(part))
+        Return draft
+    End Function
+
+    Public Shared Function DescribeTable(ByVal table As SolidEdgeDraft.Table) As String
+        Dim text As New Text.StringBuilder("table of " + CStr(table.Rows) + " rows")
+        For row As Integer = 1 To table.Rows
+            text.AppendLine().Append("  " + String.Join(" | ", From column In Enumerable.Range(1, table.Columns) Select table.Cell(row, column)))
+        Next
+        Return text.ToString()
+    End Function
+
+    ''' <summary>What the dialog can be answered with: buttons, check boxes (with their state) and list entries.</summary>
     Public Shared Function Buttons(ByVal dialog As Form) As String
-        Return String.Join("/", From c As Control In dialog.Controls.Cast(Of Control)() Where TypeOf c Is Button Select c.Text.Replace("&", ""))
+        Dim answers As New List(Of String)
+        For Each c As Control In dialog.Controls
+            If TypeOf c Is Button Then answers.Add(c.Text.Replace("&", ""))
+            If TypeOf c Is CheckBox Then answers.Add(If(CType(c, CheckBox).Checked, "(x) ", "( ) ") + c.Text)
+            If TypeOf c Is ComboBox Then
+                For Each item In CType(c, ComboBox).Items
+                    answers.Add(If(item Is CType(c, ComboBox).SelectedItem, "(selected) ", "") + item.ToString())
+                Next
+            End If
+        Next
+        Return String.Join("/", answers)
     End Function
 
 End Class
@@ -262,8 +310,13 @@ Module Program
         Dim dialog As Form = Host.OpenDialog()
         If dialog IsNot Nothing Then
             ShowDialog(Nothing, Nothing)
-            If Not Host.Answer(dialog, typed) Then
+            Dim answered As Host.Answered = Host.Answer(dialog, typed)
+            If answered = Host.Answered.No Then
                 Console.WriteLine("answer with one of: " + Host.Buttons(dialog))
+                ready.Set()
+            ElseIf answered = Host.Answered.StaysOpen Then
+                ' A choice in the dialog that leaves it open: it waits for the next line.
+                Console.WriteLine("[dialog] " + dialog.Text + ": [" + Host.Buttons(dialog) + "]")
                 ready.Set()
             End If
             Return
@@ -292,15 +345,23 @@ Module Program
         ElseIf typed.StartsWith("move ") Then
             Dim edges As Integer() = typed.Substring(5).Split(" "c).Select(Function(v) CInt(v)).ToArray()
             stub_move_window(edges(0), edges(1), edges(2), edges(3))
+        ElseIf typed = "draft" Then
+            Dim draft As SolidEdgeDraft.DraftDocument = host.NewDraft()
+            Console.WriteLine("document " + draft.Name + If(draft.SelectSet.Count > 0, ", a view of " + CType(draft.SelectSet(1), SolidEdgeDraft.DrawingView).ModelLink.Name + " selected", ""))
         ElseIf typed = "close" Then
             stub_close_window()
         ElseIf IsNumeric(typed) Then
             Dim before As Object = host.Application.ActiveDocument
+            Dim draft As SolidEdgeDraft.DraftDocument = TryCast(before, SolidEdgeDraft.DraftDocument)
+            Dim tables As Integer = If(draft Is Nothing, 0, draft.ActiveSheet.Tables.Count)
             Dim flags As Integer = host.RunCommand(CInt(typed))
             Console.WriteLine("command " + typed + " done (menu flags " + CStr(flags) + ")")
             If host.Application.ActiveDocument IsNot before Then Console.WriteLine(Host.Describe(host.Application.ActiveDocument))
+            If draft IsNot Nothing AndAlso draft.ActiveSheet.Tables.Count > tables Then
+                Console.WriteLine(Host.DescribeTable(draft.ActiveSheet.Tables(draft.ActiveSheet.Tables.Count)))
+            End If
         Else
-            Console.WriteLine("type a command ID, menus, move left top right bottom, close or quit")
+            Console.WriteLine("type a command ID, menus, draft, move left top right bottom, close or quit")
         End If
     End Sub
 

@@ -39,8 +39,8 @@ Friend Module HostDriver
 
     ''' <summary>
     ''' Runs action; each dialog it opens is recorded as "caption: text" and answered with the next
-    ''' of answers (OK where none is left). Dialogs that come later, from work the action left
-    ''' running, are waited for until each answer is given.
+    ''' of answers (OK where none is left; steps of one answer are parted by "|"). Dialogs that come
+    ''' later, from work the action left running, are waited for until each answer is given.
     ''' </summary>
     Public Function WithDialogs(ByVal action As Action, ParamArray answers As String()) As List(Of String)
         Dim seen As New List(Of String)
@@ -51,7 +51,9 @@ Friend Module HostDriver
                                    Dim dialog As Form = SEHost.Host.OpenDialog()
                                    If dialog IsNot Nothing AndAlso dialog.Visible AndAlso answered.Add(dialog) Then
                                        seen.Add(dialog.Text + ": " + SEHost.Host.DialogText(dialog))
-                                       SEHost.Host.Answer(dialog, If(queue.Count > 0, queue.Dequeue(), "OK"))
+                                       For Each answerStep In If(queue.Count > 0, queue.Dequeue(), "OK").Split("|"c)
+                                           SEHost.Host.Answer(dialog, answerStep)
+                                       Next
                                    End If
                                End Sub
         timer.Start()
