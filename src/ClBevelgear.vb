@@ -14,8 +14,8 @@ Public Class ClBevelgear
     Public Function SetData(ByRef xmlData As XmlDocument, Optional ByRef index As Short = 1) As Boolean
         Dim part As XmlElement = XML.GetPartNode(xmlData, index)
         If part Is Nothing Then Return False
-        Dim values As Double?() = {XML.GetValue(part, "z"), XML.GetValue(part, "d_ae"), XML.GetValue(part, "delta"), XML.GetValue(part, "b"), XML.GetValue(part, "h")}
-        If values.Contains(Nothing) Then Return False
+        Dim values As Double() = XML.GetValues(part, {"z", "d_ae", "delta", "b", "h"})
+        If values Is Nothing Then Return False
         z = values(0)
         d_ae = values(1)
         delta = values(2)

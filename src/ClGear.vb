@@ -33,14 +33,13 @@ Public Class ClGear
     Public Function SetData(ByRef xmlData As XmlDocument, Optional ByRef index As Short = 1) As Boolean
         Dim part As XmlElement = XML.GetPartNode(xmlData, index)
         If part Is Nothing Then Return False
-        Dim toothCount As Double? = XML.GetValue(part, "z")
-        Dim tipDiameter As Double? = XML.GetValue(part, "d_a")
+        Dim values As Double() = XML.GetValues(part, {"z", "d_a"})
         FL1array = XML.GetPoints(part, "FL1")
         FUarray = XML.GetPoints(part, "FU")
         FL2array = XML.GetPoints(part, "FL2")
-        If toothCount Is Nothing Or tipDiameter Is Nothing Or FL1array Is Nothing Or FUarray Is Nothing Or FL2array Is Nothing Then Return False
-        z = toothCount
-        d_a = tipDiameter
+        If values Is Nothing Or FL1array Is Nothing Or FUarray Is Nothing Or FL2array Is Nothing Then Return False
+        z = values(0)
+        d_a = values(1)
         FL1length = FL1array.Length
         FUlength = FUarray.Length
         FL2length = FL2array.Length

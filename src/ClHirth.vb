@@ -13,8 +13,8 @@ Public Class ClHirth
     Public Function SetData(ByRef xmlData As XmlDocument, Optional ByRef index As Short = 1) As Boolean
         Dim part As XmlElement = XML.GetPartNode(xmlData, index)
         If part Is Nothing Then Return False
-        Dim values As Double?() = {XML.GetValue(part, "z"), XML.GetValue(part, "d_a"), XML.GetValue(part, "d_i"), XML.GetValue(part, "h"), XML.GetValue(part, "b")}
-        If values.Contains(Nothing) Then Return False
+        Dim values As Double() = XML.GetValues(part, {"z", "d_a", "d_i", "h", "b"})
+        If values Is Nothing Then Return False
         z = values(0)
         d_a = values(1)
         d_i = values(2)

@@ -15,11 +15,10 @@ Public Class ClShaft
         ReDim diameter(sections.Count - 1)
         ReDim length(sections.Count - 1)
         For i As Integer = 0 To sections.Count - 1
-            Dim d As Double? = XML.GetValue(sections(i), "d")
-            Dim l As Double? = XML.GetValue(sections(i), "l")
-            If d Is Nothing Or l Is Nothing Then Return False
-            diameter(i) = d
-            length(i) = l
+            Dim values As Double() = XML.GetValues(sections(i), {"d", "l"})
+            If values Is Nothing Then Return False
+            diameter(i) = values(0)
+            length(i) = values(1)
         Next
         Return True
     End Function

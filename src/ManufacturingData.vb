@@ -38,7 +38,7 @@ Module ManufacturingData
             Exit Sub
         End If
         Dim data As String = ""
-        Dim storedType As String = NewPart.GearCalculationType()
+        Dim storedType As String = ""
         If selectedView.ContainsKey(nCmdID) Then
             Dim view As SolidEdgeDraft.DrawingView = Nothing
             If draft.SelectSet.Count > 0 Then view = TryCast(draft.SelectSet(1), SolidEdgeDraft.DrawingView)
@@ -48,12 +48,12 @@ Module ManufacturingData
             End If
             Dim stored = view.ModelLink.AttributeSets("galbedor")
             data = If(stored Is Nothing, "---", stored("data"))
-            storedType = If(stored Is Nothing, "", stored("calcType"))
+            If stored IsNot Nothing Then storedType = stored("calcType")
             nCmdID = selectedView(nCmdID)
         End If
         Dim calcType As String = currentCalculation(nCmdID).Key
         Dim index As Short = currentCalculation(nCmdID).Value
-        If calcType = AnyGearTrain Then calcType = storedType
+        If calcType = AnyGearTrain Then calcType = If(data = "", NewPart.GearCalculationType(), storedType)
 
         If Not PartDataFile(calcType, index, data) Then
             MsgBox(readErrorText, MsgBoxStyle.OkOnly, msgboxHeadline)

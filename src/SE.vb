@@ -8,7 +8,7 @@ Module SE
     Public bManufactoringDataOptions As Boolean
     ''' <summary>True while frmMessageGE is open.</summary>
     Public bMessageGE As Boolean
-    ''' <summary>Cutter radius of the tooth gap's run-out, 0 where the calculation gives none.</summary>
+    ''' <summary>Cutter radius (m) of the gap being cut, as getPoint and the tip's spiral paths read it.</summary>
     Public fraeserRadius As Double
     ''' <summary>The host, handed on at connection.</summary>
     Public objApp As SolidEdgeFramework.Application

@@ -158,6 +158,17 @@ Module XML
         Return Val(node.InnerText)
     End Function
 
+    ''' <summary>The values of the part by their names; Nothing where one is missing.</summary>
+    Public Function GetValues(ByVal part As XmlElement, ByVal names As String()) As Double()
+        Dim values(names.Length - 1) As Double
+        For i As Integer = 0 To names.Length - 1
+            Dim value As Double? = GetValue(part, names(i))
+            If value Is Nothing Then Return Nothing
+            values(i) = value
+        Next
+        Return values
+    End Function
+
     ''' <summary>The point list of the part (P elements with x and y in mm); Nothing where it is missing.</summary>
     Public Function GetPoints(ByVal part As XmlElement, ByVal name As String) As Point3D()
         Dim list As XmlElement = part(name)

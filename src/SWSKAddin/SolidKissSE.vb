@@ -668,8 +668,8 @@ Public Class SolidKissSE
 
     ''' <summary>
     ''' Releases the three references taken in OnConnection (the COM ones through the marshaller) and
-    ''' sets each to Nothing, so a repeated call skips them. The logout block below does not depend on m_Commands, so it also
-    ''' runs when the connection stopped early.
+    ''' sets each to Nothing, so a repeated call skips them. The logout block below does not depend on
+    ''' m_Commands, so it also runs when the connection stopped early.
     ''' </summary>
     Public Sub OnDisconnection(ByVal DisconnectMode As SolidEdgeFramework.SeDisconnectMode) Implements SolidEdgeFramework.ISolidEdgeAddIn.OnDisconnection
 
