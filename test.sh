@@ -7,7 +7,7 @@ gcc -shared -fPIC -Wall -O2 -o bin/libTBKConnect64.so stubs/native/tbkconnect.c
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 cp "$packages/xunit.runner.console/2.9.3/tools/net472/"* bin/
 # The tests get a home of their own: Mono's registry and the user profile the add-in searches.
-export HOME=$(mktemp -d) MONO_IOMAP=all
+export HOME=$(mktemp -d) MONO_IOMAP=all LC_ALL=C.UTF-8
 set +e
 xvfb-run -a mono bin/xunit.console.exe bin/galbedor.Tests.dll -noappdomain | tee "$HOME/xunit.log"
 status=${PIPESTATUS[0]}
