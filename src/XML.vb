@@ -27,7 +27,6 @@ Module XML
     Public Sub IniXML()
         objINIXML = New XmlDocument
         objINIXML.Load(SettingsFile())
-        basePath = My.Application.Info.DirectoryPath
         activeLang = Setting("language")
         langtype = GetLangType(activeLang)
         domain = Setting("domain")
