@@ -26,10 +26,14 @@ Public Class ModuleTests
         Dim log As String = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("TBK2014_LOG", log)
         Dim host As SEHost.Host = HostWithPart("tbkVersion", "true", "tbkPath", binFolder)
+        ' One start at a time, so that the stand-ins do not write the log together.
+        Dim starts = Function() File.ReadAllLines(log).Count(Function(l) l.StartsWith("[TBK2014]"))
         host.RunCommand(3)
+        PumpUntil(Function() starts() = 1)
         host.RunCommand(13)
+        PumpUntil(Function() starts() = 2)
         OpenModul("Shaft", True, "", "", 3)
-        PumpUntil(Function() File.ReadAllLines(log).Count(Function(l) l.StartsWith("[TBK2014]")) = 3)
+        PumpUntil(Function() starts() = 3)
 
         Dim started = File.ReadAllLines(log).Where(Function(l) l.StartsWith("[TBK2014]")).OrderBy(Function(l) l).ToArray()
         Assert.Equal("[TBK2014] started with -module=cylindricalgearpair -calculationFile=" + Path.Combine(tempDir, "GearPair0.xml"), started(0))
