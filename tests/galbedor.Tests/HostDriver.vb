@@ -101,18 +101,12 @@ Friend Module HostDriver
         Environment.SetEnvironmentVariable("TBK_ACCOUNTS", file)
     End Sub
 
-    ' What the connection library stand-in holds.
+    ' What the connection library stand-in holds, beyond the calls the add-in declares.
     <DllImport("libTBKConnect64.so")> Public Function stub_opened() As String
     End Function
     <DllImport("libTBKConnect64.so")> Public Function stub_account() As String
     End Function
-    <DllImport("libTBKConnect64.so")> Public Function TBK_ea_IsLoggedIn() As Boolean
-    End Function
-    <DllImport("libTBKConnect64.so")> Public Function TBK_destroy() As Integer
-    End Function
     <DllImport("libTBKConnect64.so")> Public Function stub_data() As String
-    End Function
-    <DllImport("libTBKConnect64.so")> Public Function TBK_getCurrentModuleName() As String
     End Function
     <DllImport("libTBKConnect64.so")> Public Sub stub_move_window(ByVal left As Integer, ByVal top As Integer, ByVal right As Integer, ByVal bottom As Integer)
     End Sub
