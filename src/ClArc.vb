@@ -26,8 +26,8 @@ Friend Class ClArc
         Me.New(preArc.endPoint, endPoint, preArc.ccw, New ClLine(preArc.endPoint, preArc.centerPoint))
         ' Both centres lie on one line through the start point, so their angles from it are equal
         ' or differ by 180. A different angle means the curve turns the other way, so the
-        ' direction flips.
-        If Not (Math.Abs(startPoint.angle(preArc.centerPoint) - startPoint.angle(centerPoint)) < 0.000001) Then
+        ' direction flips. Without a centre the arc stays invalid.
+        If isArcOfCircle AndAlso Not (Math.Abs(startPoint.angle(preArc.centerPoint) - startPoint.angle(centerPoint)) < 0.000001) Then
             ccw = Not ccw
         End If
     End Sub

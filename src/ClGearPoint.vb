@@ -45,7 +45,7 @@ Friend Class ClGearPoint
         Dim midX As Double = (x + p.xCoord) / 2
         Dim midY As Double = (y + p.yCoord) / 2
         If p.yCoord = y Then
-            Return New ClLine(midX, 0, 0)
+            Return New ClLine(New ClGearPoint(midX, y), New ClGearPoint(midX, y + 1))
         End If
         Dim m As Double = -(p.xCoord - x) / (p.yCoord - y)
         Return New ClLine(0, m, midY - m * midX)

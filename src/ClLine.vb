@@ -1,12 +1,14 @@
 ''' <summary>
 ''' Non-vertical lines are stored as y = m*x + b with the y field left 0. A vertical line keeps its
-''' x position in the y field, with m and b left 0.
+''' x position in the y field, with m and b left 0, and is marked vertical, since the vertical line
+''' x = 0 is otherwise stored as the line y = 0.
 ''' </summary>
 Friend Class ClLine
 
     Private y As Double
     Private m As Double
     Private b As Double
+    Private vertical As Boolean
 
     Sub New()
         y = 0.0
@@ -29,6 +31,7 @@ Friend Class ClLine
         If p2.xCoord - p1.xCoord = 0 Then
             'senkrechte gerade
             y = p1.xCoord
+            vertical = True
         Else
             Dim x1 As Double = p1.xCoord
             Dim y1 As Double = p1.yCoord
@@ -78,7 +81,8 @@ Friend Class ClLine
         Dim y As Double
         Dim m As Double
 
-        ' Equal slopes with different b return Nothing, and so do coincident lines.
+        ' Equal slopes with different b return Nothing, and so do coincident lines and any two
+        ' vertical lines.
         If Me.parallelTo(line) Then
             'parallele Geraden im Unendlichen
             Return Nothing
@@ -146,7 +150,7 @@ Friend Class ClLine
     Public Function parallelTo(ByVal line As ClLine) As Boolean
 
         Dim eq As Boolean = False
-        If line.yVal = Me.y And line.mVal = Me.m Then eq = True
+        If line.vertical = vertical And (vertical Or line.mVal = Me.m) Then eq = True
         Return eq
 
     End Function
@@ -154,8 +158,8 @@ Friend Class ClLine
     Public Function parallelToX() As Boolean
 
         Dim eq As Boolean = False
-        ' A vertical line at x = 0 also has y = 0 and m = 0, so it passes this test too.
-        If Me.y = 0 And Me.m = 0 Then eq = True
+        ' A vertical line at x = 0 also has y = 0 and m = 0, so its mark keeps it out.
+        If Me.y = 0 And Me.m = 0 And Not vertical Then eq = True
         Return eq
 
     End Function

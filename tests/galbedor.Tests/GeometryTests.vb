@@ -75,6 +75,8 @@ Public Class GeometryTests
 
         Assert.Empty(New ClArcs(New Double(,) {{0, 0}, {1, 1}, {2, 2}}))
         Assert.Empty(New ClArcs(New Double(,) {{0, 10}, {6, 8}}))
+        ' A point on the tangent at the last end gives no centre, so the chain is dropped.
+        Assert.Empty(New ClArcs(New Double(,) {{0, 10}, {6, 8}, {10, 0}, {10, -5}}))
         Dim mirrored As ClArc = one(0).mirrorY()
         Assert.Equal(-10.0, mirrored.startPoint.xCoord, 9)
         Assert.Equal(0.0, mirrored.endPoint.xCoord, 9)
@@ -86,15 +88,19 @@ Public Class GeometryTests
         Dim falling As New ClLine(New ClGearPoint(0, 4), New ClGearPoint(4, 0))
         Dim vertical As New ClLine(New ClGearPoint(2, -1), New ClGearPoint(2, 7))
         Dim horizontal As New ClLine(New ClGearPoint(-3, 3), New ClGearPoint(5, 3))
+        ' The vertical line x = 0 is stored like the line y = 0.
+        Dim yAxis As New ClLine(New ClGearPoint(0, -1), New ClGearPoint(0, 7))
         Dim cases = {Tuple.Create(sloped, falling, 5 / 3, 7 / 3), Tuple.Create(sloped, vertical, 2.0, 3.0),
                      Tuple.Create(vertical, horizontal, 2.0, 3.0), Tuple.Create(horizontal, sloped, 2.0, 3.0),
-                     Tuple.Create(falling, horizontal, 1.0, 3.0)}
+                     Tuple.Create(falling, horizontal, 1.0, 3.0), Tuple.Create(horizontal, yAxis, 0.0, 3.0),
+                     Tuple.Create(yAxis, horizontal, 0.0, 3.0), Tuple.Create(falling, yAxis, 0.0, 4.0)}
         For Each c In cases
             Dim p As ClGearPoint = c.Item1.intersection(c.Item2)
             Assert.Equal(c.Item3, p.xCoord, 9)
             Assert.Equal(c.Item4, p.yCoord, 9)
         Next
         Assert.Null(sloped.intersection(New ClLine(New ClGearPoint(0, 0), New ClGearPoint(1, 2))))
+        Assert.Null(vertical.intersection(yAxis))
         Assert.Null(New ClGearPoint(1, 1).bisectorSide(New ClGearPoint(1, 1)))
     End Sub
 
