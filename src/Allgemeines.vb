@@ -53,6 +53,7 @@ Module Allgemeines
     '--------------------------------------------------------------------------------------------------
 
     Public eaCreateRet As Integer = -1
+    Private ReadOnly eaStartLock As New Object
     Dim handleEA As Long
 
     ' Vari. für Spracheinbindung, Paths und Languagefile
@@ -228,7 +229,7 @@ Module Allgemeines
             pr.StartInfo.WorkingDirectory = tbkPath
 
             path = tbkPath
-            If path.EndsWith("\c") Then
+            If path.EndsWith("\") Then
                 path = path + "TBK2014.exe"
             Else
                 path = path + "\TBK2014.exe"
@@ -295,7 +296,12 @@ Module Allgemeines
         If eaCreateRet <> 0 Then frmLoading.Show()
         ' The native calls run on a worker thread so the CAD window stays responsive. Because this
         ' is an Async Sub, the caller returns before the module has started.
-        Await Task.Run(Sub() OpenEassistantModul2(moduleName))
+        ' One start at a time: a second module waits until the first has its instance and window.
+        Await Task.Run(Sub()
+                           SyncLock eaStartLock
+                               OpenEassistantModul2(moduleName)
+                           End SyncLock
+                       End Sub)
         If frmLoading.Visible Then frmLoading.Close()
     End Sub
 

@@ -160,7 +160,7 @@ Class GALBEDORXsltContext
             Select Case Name
                 Case "format"
                     ' Exactly two arguments: the value and the format string.
-                    Return New GWJXPathExtensionFunctions(2, 2, XPathResultType.Number, ArgTypes, "format")
+                    Return New GWJXPathExtensionFunctions(2, 2, XPathResultType.String, ArgTypes, "format")
                 Case "lang"
                     ' Exactly one argument: the text key.
                     Return New GWJXPathExtensionFunctions(1, 1, XPathResultType.String, ArgTypes, "lang")

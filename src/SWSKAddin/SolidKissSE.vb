@@ -374,11 +374,10 @@ Public Class SolidKissSE
                     If File.Exists(javaDeploymentSettingsPath) Then
                         Try
                             properties = New Properties
-                            Dim objectreader As StreamReader
-                            objectreader = New StreamReader(javaDeploymentSettingsPath)
-                            properties.Load(objectreader)
-                            javaJVMSettingsPath = properties.GetProperty("deployment.system.config")
-                            objectreader.Close()
+                            Using objectreader As New StreamReader(javaDeploymentSettingsPath)
+                                properties.Load(objectreader)
+                                javaJVMSettingsPath = If(properties.GetProperty("deployment.system.config"), "")
+                            End Using
 
                         Catch ex As Exception
                             ' A read failure blanks the path, so the File.Exists check below sends
@@ -408,14 +407,13 @@ Public Class SolidKissSE
                 If File.Exists(javaJVMSettingsPath) Then
                     Try
                         properties = New Properties
-                        Dim objectreader As StreamReader
-                        objectreader = New StreamReader(javaJVMSettingsPath)
-                        properties.Load(objectreader)
-                        ' This is the same unescaping as for the settings path, applied to the
-                        ' cache folder. Any failure to read the file or the key leaves the folder
-                        ' empty, and the default Cache.json is used.
-                        jvmManagerCacheDir = properties.GetProperty("ows.jvm.manager.cache.dir").Replace("file\:/", "").Replace("\:", ":")
-                        objectreader.Close()
+                        Using objectreader As New StreamReader(javaJVMSettingsPath)
+                            properties.Load(objectreader)
+                            ' This is the same unescaping as for the settings path, applied to the
+                            ' cache folder. Any failure to read the file or the key leaves the folder
+                            ' empty, and the default Cache.json is used.
+                            jvmManagerCacheDir = properties.GetProperty("ows.jvm.manager.cache.dir").Replace("file\:/", "").Replace("\:", ":")
+                        End Using
 
                     Catch ex As Exception
                         jvmManagerCacheDir = ""
@@ -584,11 +582,11 @@ Public Class SolidKissSE
 
             If SEversion > SErelease Then
                 If Allgemeines.tbkVersion Then
-                    MsgBox(Allgemeines.lang.getText("txt_checkVersion") & vbNewLine & SErelease & Allgemeines.lang.getText("txt_previous") & vbNewLine & Allgemeines.lang.getText("txt_contactReseller_TBK"), MsgBoxStyle.OkOnly, Allgemeines.msgboxHeadline)
+                    MsgBox(Allgemeines.lang.getText("txt_checkVersion") & " " & SEreleaseName & " " & Allgemeines.lang.getText("txt_previous") & vbNewLine & Allgemeines.lang.getText("txt_contactReseller_TBK"), MsgBoxStyle.OkOnly, Allgemeines.msgboxHeadline)
 
 
                 Else
-                    MsgBox(Allgemeines.lang.getText("txt_checkVersion") & vbNewLine & SErelease & Allgemeines.lang.getText("txt_previous") & vbNewLine & Allgemeines.lang.getText("txt_contactReseller"), MsgBoxStyle.OkOnly, Allgemeines.msgboxHeadline)
+                    MsgBox(Allgemeines.lang.getText("txt_checkVersion") & " " & SEreleaseName & " " & Allgemeines.lang.getText("txt_previous") & vbNewLine & Allgemeines.lang.getText("txt_contactReseller"), MsgBoxStyle.OkOnly, Allgemeines.msgboxHeadline)
 
 
                 End If
