@@ -7,15 +7,15 @@ Imports SolidEdgeGeometry
 ''' </summary>
 Module OffsetSplines
     ''' <summary>
-    ''' Berechnung der Spirale am Zahnanfang. Teil der Fuﬂwerte
+    ''' Berechnung der Spirale am Zahnanfang. Teil der Fußwerte
     ''' </summary>
     ''' <param name="radius">der Radius des Rohteils</param>
-    ''' <param name="helPitch">Die Steigung des zu fr‰senden Zahns</param>
-    ''' <param name="breite">Die zu fr‰sende Zahnbreite</param>
-    ''' <param name="schraegungsrichtung">Die Schr‰gungsrichtung des Zahnverlaufs</param>
+    ''' <param name="helPitch">Die Steigung des zu fräsenden Zahns</param>
+    ''' <param name="breite">Die zu fräsende Zahnbreite</param>
+    ''' <param name="schraegungsrichtung">Die Schrägungsrichtung des Zahnverlaufs</param>
     ''' <param name="pfadArray">Das Array in das die Punkte der Spirale eingetragen werden.</param>
-    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefr‰st wird.</param>
-    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 f¸r volle und erste Einstiche, -1 f¸r den letzten Einstich</param>
+    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefräst wird.</param>
+    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 für volle und erste Einstiche, -1 für den letzten Einstich</param>
     ''' <param name="richtungsArray">Ein Array von 0..2 wo welche Richtung eingetragen wird. {X=0,Y=1,Z=2}</param>
     Public Sub SpiralberechnungAnfangFuss(ByRef radius As Double, ByRef helPitch As Double, ByRef breite As Double, ByRef schraegungsrichtung As Boolean, ByRef pfadArray(,) As Double, ByRef auslauf As Double, ByRef richtung As Double, ByRef richtungsArray() As Integer)
         ' pfadArray is replaced by ReDim. The scalar parameters are ByRef but never written.
@@ -65,7 +65,7 @@ Module OffsetSplines
                 ' This boundary row uses the exact auslauf rather than auslaufSteps / 1000, so the
                 ' lifted part always starts at axial auslauf * richtung, even when auslauf * 1000
                 ' is not a whole number.
-                phiG = (1 / stepPhi) * auslauf 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * auslauf 'Erster "Zähler der Spirale"!
                 pfadArray(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 pfadArray(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -90,7 +90,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * auslauf 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * auslauf 'Erster "Zähler der Spirale"!
                 pfadArray(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                 pfadArray(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -187,7 +187,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * breite 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * breite 'Erster "Zähler der Spirale"!
                 pfadArray(steps - 1, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(steps - 1, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 pfadArray(steps - 1, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -198,7 +198,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * breite 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * breite 'Erster "Zähler der Spirale"!
                 pfadArray(steps - 1, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(steps - 1, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                 pfadArray(steps - 1, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -275,12 +275,12 @@ Module OffsetSplines
     ''' Berechnung der Spirale am Zahnanfang. Teil der Kopfwerte
     ''' </summary>
     ''' <param name="radius">der Radius des Rohteils</param>
-    ''' <param name="helPitch">Die Steigung des zu fr‰senden Zahns</param>
-    ''' <param name="breite">Die zu fr‰sende Zahnbreite</param>
-    ''' <param name="schraegungsrichtung">Die Schr‰gungsrichtung des Zahnverlaufs</param>
+    ''' <param name="helPitch">Die Steigung des zu fräsenden Zahns</param>
+    ''' <param name="breite">Die zu fräsende Zahnbreite</param>
+    ''' <param name="schraegungsrichtung">Die Schrägungsrichtung des Zahnverlaufs</param>
     ''' <param name="pfadArray">Das Array in das die Punkte der Spirale eingetragen werden.</param>
-    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefr‰st wird.</param>
-    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 f¸r volle und erste Einstiche, -1 f¸r den letzten Einstich</param>
+    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefräst wird.</param>
+    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 für volle und erste Einstiche, -1 für den letzten Einstich</param>
     ''' <param name="richtungsArray">Ein Array von 0..2 wo welche Richtung eingetragen wird. {X=0,Y=1,Z=2}</param>
     Public Sub SpiralberechnungAnfangKopf(ByRef radius As Double, ByRef helPitch As Double, ByRef breite As Double, ByRef schraegungsrichtung As Boolean, ByRef pfadArray(,) As Double, ByRef auslauf As Double, ByRef richtung As Double, ByRef richtungsArray() As Integer)
 
@@ -321,7 +321,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * auslauf 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * auslauf 'Erster "Zähler der Spirale"!
                 pfadArray(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 pfadArray(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -342,7 +342,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * auslauf 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * auslauf 'Erster "Zähler der Spirale"!
                 pfadArray(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                 pfadArray(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -479,7 +479,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * SE.fraeserRadius 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * SE.fraeserRadius 'Erster "Zähler der Spirale"!
                 pfadArray(steps - 1, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(steps - 1, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 pfadArray(steps - 1, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -490,7 +490,7 @@ Module OffsetSplines
                     pfadArray(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                     pfadArray(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
                 Next
-                phiG = (1 / stepPhi) * SE.fraeserRadius 'Erster "Z‰hler der Spirale"!
+                phiG = (1 / stepPhi) * SE.fraeserRadius 'Erster "Zähler der Spirale"!
                 pfadArray(steps - 1, richtungsArray(0)) = stepPhi * phiG * richtung
                 pfadArray(steps - 1, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI) * -1
                 pfadArray(steps - 1, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -594,15 +594,15 @@ Module OffsetSplines
     End Sub
 
     ''' <summary>
-    ''' Berechnung der Spirale am Zahnende. Teil der Fuﬂwerte
+    ''' Berechnung der Spirale am Zahnende. Teil der Fußwerte
     ''' </summary>
     ''' <param name="radius">der Radius des Rohteils</param>
-    ''' <param name="helPitch">Die Steigung des zu fr‰senden Zahns</param>
-    ''' <param name="breite">Die zu fr‰sende Zahnbreite</param>
-    ''' <param name="schraegungsrichtung">Die Schr‰gungsrichtung des Zahnverlaufs</param>
+    ''' <param name="helPitch">Die Steigung des zu fräsenden Zahns</param>
+    ''' <param name="breite">Die zu fräsende Zahnbreite</param>
+    ''' <param name="schraegungsrichtung">Die Schrägungsrichtung des Zahnverlaufs</param>
     ''' <param name="pfadArray">Das Array in das die Punkte der Spirale eingetragen werden.</param>
-    ''' <param name="zahnBreite">Der Anteil der Geraden der vor und hinter der Spirale gefr‰st wird.</param>
-    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 f¸r volle und erste Einstiche, -1 f¸r den letzten Einstich</param>
+    ''' <param name="zahnBreite">Der Anteil der Geraden der vor und hinter der Spirale gefräst wird.</param>
+    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 für volle und erste Einstiche, -1 für den letzten Einstich</param>
     ''' <param name="richtungsArray">Ein Array von 0..2 wo welche Richtung eingetragen wird. {X=0,Y=1,Z=2}</param>
     Public Sub SpiralberechnungEndeFuss(ByRef radius As Double, ByRef helPitch As Double, ByRef breite As Double, ByRef schraegungsrichtung As Boolean, ByRef pfadArray(,) As Double, ByRef zahnBreite As Double, ByRef richtung As Double, ByRef richtungsArray() As Integer)
         'as long as we deal with a fraeser for cutting, we have to mirror the out given values to get the fraeser in the right spin number...
@@ -643,7 +643,7 @@ Module OffsetSplines
                 zwischenArr(i, richtungsArray(1)) = (radius * Math.Sin(phiG * Math.PI)) * -1
                 zwischenArr(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
             Next
-            phiG = (1 / stepPhi) * zahnBreite 'Erster "Z‰hler der Spirale"!
+            phiG = (1 / stepPhi) * zahnBreite 'Erster "Zähler der Spirale"!
             zwischenArr(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
             zwischenArr(auslaufSteps, richtungsArray(1)) = (radius * Math.Sin(phiG * Math.PI)) * -1
             zwischenArr(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -664,7 +664,7 @@ Module OffsetSplines
                 zwischenArr(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 zwischenArr(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
             Next
-            phiG = (1 / stepPhi) * zahnBreite 'Erster "Z‰hler der Spirale"!
+            phiG = (1 / stepPhi) * zahnBreite 'Erster "Zähler der Spirale"!
             zwischenArr(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
             zwischenArr(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
             zwischenArr(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -754,12 +754,12 @@ Module OffsetSplines
     ''' Berechnung der Spirale am Zahnende. Teil der Kopfwerte
     ''' </summary>
     ''' <param name="radius">der Radius des Rohteils</param>
-    ''' <param name="helPitch">Die Steigung des zu fr‰senden Zahns</param>
-    ''' <param name="breite">Die zu fr‰sende Zahnbreite</param>
-    ''' <param name="schraegungsrichtung">Die Schr‰gungsrichtung des Zahnverlaufs</param>
+    ''' <param name="helPitch">Die Steigung des zu fräsenden Zahns</param>
+    ''' <param name="breite">Die zu fräsende Zahnbreite</param>
+    ''' <param name="schraegungsrichtung">Die Schrägungsrichtung des Zahnverlaufs</param>
     ''' <param name="pfadArray">Das Array in das die Punkte der Spirale eingetragen werden.</param>
-    ''' <param name="zahnBreite">Der Anteil der Geraden der vor und hinter der Spirale gefr‰st wird.</param>
-    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 f¸r volle und erste Einstiche, -1 f¸r den letzten Einstich</param>
+    ''' <param name="zahnBreite">Der Anteil der Geraden der vor und hinter der Spirale gefräst wird.</param>
+    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 für volle und erste Einstiche, -1 für den letzten Einstich</param>
     ''' <param name="richtungsArray">Ein Array von 0..2 wo welche Richtung eingetragen wird. {X=0,Y=1,Z=2}</param>
     Public Sub SpiralberechnungEndeKopf(ByRef radius As Double, ByRef helPitch As Double, ByRef breite As Double, ByRef schraegungsrichtung As Boolean, ByRef pfadArray(,) As Double, ByRef zahnBreite As Double, ByRef richtung As Double, ByRef richtungsArray() As Integer)
 
@@ -795,7 +795,7 @@ Module OffsetSplines
                 zwischenArr(i, richtungsArray(1)) = (radius * Math.Sin(phiG * Math.PI)) * -1
                 zwischenArr(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
             Next
-            phiG = (1 / stepPhi) * zahnBreite 'Erster "Z‰hler der Spirale"!
+            phiG = (1 / stepPhi) * zahnBreite 'Erster "Zähler der Spirale"!
             zwischenArr(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
             zwischenArr(auslaufSteps, richtungsArray(1)) = (radius * Math.Sin(phiG * Math.PI)) * -1
             zwischenArr(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -816,7 +816,7 @@ Module OffsetSplines
                 zwischenArr(i, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
                 zwischenArr(i, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
             Next
-            phiG = (1 / stepPhi) * zahnBreite 'Erster "Z‰hler der Spirale"!
+            phiG = (1 / stepPhi) * zahnBreite 'Erster "Zähler der Spirale"!
             zwischenArr(auslaufSteps, richtungsArray(0)) = stepPhi * phiG * richtung
             zwischenArr(auslaufSteps, richtungsArray(1)) = radius * Math.Sin(phiG * Math.PI)
             zwischenArr(auslaufSteps, richtungsArray(2)) = radius * Math.Cos(phiG * Math.PI)
@@ -947,20 +947,20 @@ Module OffsetSplines
     'getPoint erledigt das von den vier Segmenten als Vorbereitung fuer getPartPoint
     'ueber das richtungsArray kann festgelegt werden welcher Punkt konvertiert wird. ist 0 < x, 0 < y und 0 < z
     'point ist ein 3D Points welcher aus dem Konstruieren der Verzahnung stammt
-    'auslauf ist der Zahnfuﬂ bzw Kopfauslauf
-    'helPitch ist das maﬂ das den Spiralwinkel angibt
+    'auslauf ist der Zahnfuß bzw Kopfauslauf
+    'helPitch ist das maß das den Spiralwinkel angibt
 
     ''' <summary>
-    ''' Erzeugt die Punkte f¸r die Konvertierung. Muss f¸r jedes Segment einzelnd aufgerufen werden. 
+    ''' Erzeugt die Punkte für die Konvertierung. Muss für jedes Segment einzelnd aufgerufen werden. 
     ''' </summary>
     ''' <param name="richtungsArray">Ein Array von 0..2 wo welche Richtung eingetragen wird. {X=0,Y=1,Z=2}</param>
     ''' <param name="point">Der Punkt der Konvertiert werden soll. Einer der nach der Konstrukion der Verzahnung entstand</param>
-    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefr‰st wird.</param>
-    ''' <param name="helPitch">Die Steigung des zu fr‰senden Zahns</param>
-    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 f¸r volle und erste Einstiche, -1 f¸r den letzten Einstich</param>
+    ''' <param name="auslauf">Der Anteil der Geraden der vor und hinter der Spirale gefräst wird.</param>
+    ''' <param name="helPitch">Die Steigung des zu fräsenden Zahns</param>
+    ''' <param name="richtung">Die Richtung in die gerechnet werden muss. 1 für volle und erste Einstiche, -1 für den letzten Einstich</param>
     ''' <param name="prozent">Prozentualen Stand der gefraesten Spirale</param>
     ''' <param name="ursprung">Das .pos das vom Benutzer selbst gesetzt wird</param>
-    ''' <param name="rootX">Der x-Wert der Berechung der den Punkt um den für das Ankoppeln in Loft-Mode ¸ber einen punkt legt und ihn somit nach x-Negativ verschiebt. </param>
+    ''' <param name="rootX">Der x-Wert der Berechung der den Punkt um den für das Ankoppeln in Loft-Mode über einen punkt legt und ihn somit nach x-Negativ verschiebt. </param>
     ''' <param name="rootY">Der y-Wert des Wirkabstandes.</param>
     ''' <returns>Ein Point als Array von X=0..Y=1..Z=2</returns>
     Public Function getPoint(ByRef richtungsArray() As Integer, ByRef point As Object, ByRef auslauf As Double, ByRef helPitch As Double, ByRef richtung As Integer, ByRef prozent As Double, ByRef ursprung() As Double, ByRef rootX As Double, ByRef rootY As Double) As Double()
@@ -1207,7 +1207,7 @@ Module OffsetSplines
             ReDim keytypes(gearProArray.Length / 3 - 1)
             pointPartsArray(0) = objdoc.Constructions.KeyPointCurves.AddEx(gearProArray.Length / 3, types, anchors, keytypes, gearProArray, SolidEdgePart.KeypointEndConditionConstants.igRounded, SolidEdgePart.KeypointEndConditionConstants.igRounded)
         End If
-        'die Fuﬂrundung wird gezeichnet.
+        'die Fußrundung wird gezeichnet.
         p = (0)
         ' Assumes FL1array holds exactly FL1length points: the loop walks the whole array, but the
         ' buffer is sized from FL1length. FUarray and FL2array follow the same rule below.
