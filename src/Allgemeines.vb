@@ -173,13 +173,10 @@ Module Allgemeines
     Public Declare Function SetWindowPos Lib "user32" (ByVal hWnd As IntPtr, ByVal hWndInsertAfter As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal uFlags As Boolean) As Boolean
 
     Public Function InitLang(ByRef langtype As String) As Boolean
-        Dim d As Boolean
-
         lang = New language
-        InitLang = d
         ' The language file is read from the plugin's own install folder, not from languagePath.
         lang.Init(My.Application.Info.DirectoryPath + "\language.csv", langtype)
-        Return d
+        Return False
 
     End Function
 
@@ -494,12 +491,11 @@ fin:
     ''' </summary>
     Public Function Pause(ByRef Pausenlänge As Double)
         Dim Beginn As Double
-        Dim Ergebnis As Object
-        Pause = Ergebnis
         Beginn = Timer
         Do While Timer < Beginn + Pausenlänge
             System.Windows.Forms.Application.DoEvents()
         Loop
+        Return Nothing
     End Function
 
     '-----------------------------------------------------------------------------------------------------------------------------------------------'

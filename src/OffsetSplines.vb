@@ -1171,14 +1171,12 @@ Module OffsetSplines
         ' is the second KK segment and 5 is the closing curve. Slots 0 and 4 stay Nothing unless
         ' gear.KK is set.
         Dim pointPartsArray(5) As SolidEdgePart.KeyPointCurve
-        Dim testsegmentarray() As Double
         Dim tester() As Double
         Dim p As Integer
         Dim gearProArray(5) As Double
         Dim types() As SolidEdgeConstants.PointTypeConstants
         Dim anchors() As Object
         Dim keytypes() As SolidEdgeConstants.KeyPointType
-        Dim crKeyPointCurve As SolidEdgePart.KeyPointCurve
         Dim profFeature As SolidEdgePart.ProfileSet
         Dim pro As SolidEdgePart.Profile
         Dim refFeature As SolidEdgePart.RefPlane
@@ -1187,17 +1185,15 @@ Module OffsetSplines
             ReDim gearProArray(5)
             tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            testsegmentarray = tester
-            gearProArray(0) = testsegmentarray(0)
-            gearProArray(1) = testsegmentarray(1)
-            gearProArray(2) = testsegmentarray(2)
+            gearProArray(0) = tester(0)
+            gearProArray(1) = tester(1)
+            gearProArray(2) = tester(2)
 
             tester = getPoint(richtungsArray, gear.KK1array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            testsegmentarray = tester
-            gearProArray(3) = testsegmentarray(0)
-            gearProArray(4) = testsegmentarray(1)
-            gearProArray(5) = testsegmentarray(2)
+            gearProArray(3) = tester(0)
+            gearProArray(4) = tester(1)
+            gearProArray(5) = tester(2)
 
             ' anchors, types and keytypes keep their default values; only their length, one entry
             ' per point, has to match the count passed to AddEx. Length is a multiple of 3, so the
@@ -1216,10 +1212,9 @@ Module OffsetSplines
 
         For Each FL1point In gear.FL1array
             tester = getPoint(richtungsArray, FL1point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            testsegmentarray = tester
-            gearProArray(p) = testsegmentarray(0)
-            gearProArray(p + 1) = testsegmentarray(1)
-            gearProArray(p + 2) = testsegmentarray(2)
+            gearProArray(p) = tester(0)
+            gearProArray(p + 1) = tester(1)
+            gearProArray(p + 2) = tester(2)
             p = p + 3
         Next
 
@@ -1235,10 +1230,9 @@ Module OffsetSplines
         For Each FUpoint In gear.FUarray
             tester = getPoint(richtungsArray, FUpoint, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            testsegmentarray = tester
-            gearProArray(p) = testsegmentarray(0)
-            gearProArray(p + 1) = testsegmentarray(1)
-            gearProArray(p + 2) = testsegmentarray(2)
+            gearProArray(p) = tester(0)
+            gearProArray(p + 1) = tester(1)
+            gearProArray(p + 2) = tester(2)
             p = p + 3
         Next
 
@@ -1254,10 +1248,9 @@ Module OffsetSplines
         For Each FL2point In gear.FL2array
             tester = getPoint(richtungsArray, FL2point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            testsegmentarray = tester
-            gearProArray(p) = testsegmentarray(0)
-            gearProArray(p + 1) = testsegmentarray(1)
-            gearProArray(p + 2) = testsegmentarray(2)
+            gearProArray(p) = tester(0)
+            gearProArray(p + 1) = tester(1)
+            gearProArray(p + 2) = tester(2)
             p = p + 3
         Next
 
@@ -1270,15 +1263,13 @@ Module OffsetSplines
             ReDim gearProArray(5)
             ' KK2array is read from index 1 to index 0, the reverse of KK1array.
             tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            testsegmentarray = tester
-            gearProArray(0) = testsegmentarray(0)
-            gearProArray(1) = testsegmentarray(1)
-            gearProArray(2) = testsegmentarray(2)
+            gearProArray(0) = tester(0)
+            gearProArray(1) = tester(1)
+            gearProArray(2) = tester(2)
             tester = getPoint(richtungsArray, gear.KK2array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            testsegmentarray = tester
-            gearProArray(3) = testsegmentarray(0)
-            gearProArray(4) = testsegmentarray(1)
-            gearProArray(5) = testsegmentarray(2)
+            gearProArray(3) = tester(0)
+            gearProArray(4) = tester(1)
+            gearProArray(5) = tester(2)
 
             ReDim anchors(gearProArray.Length / 3 - 1)
             ReDim types(gearProArray.Length / 3 - 1)
@@ -1289,22 +1280,19 @@ Module OffsetSplines
             If gear.z > 0 Then
                 ReDim gearProArray(8)
                 tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(0) = testsegmentarray(0)
-                gearProArray(1) = testsegmentarray(1)
-                gearProArray(2) = testsegmentarray(2)
+                gearProArray(0) = tester(0)
+                gearProArray(1) = tester(1)
+                gearProArray(2) = tester(2)
                 ' The added point on the Y axis of the input frame gives the closing curve a third
                 ' point between the two KK ends.
                 tester = getPoint(richtungsArray, New Point3D(0, gear.d_a * 0.55, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(3) = testsegmentarray(0)
-                gearProArray(4) = testsegmentarray(1)
-                gearProArray(5) = testsegmentarray(2)
+                gearProArray(3) = tester(0)
+                gearProArray(4) = tester(1)
+                gearProArray(5) = tester(2)
                 tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(6) = testsegmentarray(0)
-                gearProArray(7) = testsegmentarray(1)
-                gearProArray(8) = testsegmentarray(2)
+                gearProArray(6) = tester(0)
+                gearProArray(7) = tester(1)
+                gearProArray(8) = tester(2)
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
                 ReDim types(gearProArray.Length / 3 - 1)
@@ -1315,16 +1303,14 @@ Module OffsetSplines
                 ' gearProArray still has the six slots from the KK2 curve, so these two points
                 ' fill it exactly.
                 tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(0) = testsegmentarray(0)
-                gearProArray(1) = testsegmentarray(1)
-                gearProArray(2) = testsegmentarray(2)
+                gearProArray(0) = tester(0)
+                gearProArray(1) = tester(1)
+                gearProArray(2) = tester(2)
 
                 tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(3) = testsegmentarray(0)
-                gearProArray(4) = testsegmentarray(1)
-                gearProArray(5) = testsegmentarray(2)
+                gearProArray(3) = tester(0)
+                gearProArray(4) = tester(1)
+                gearProArray(5) = tester(2)
 
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
@@ -1338,22 +1324,19 @@ Module OffsetSplines
             If gear.z > 0 Then
                 ReDim gearProArray(8)
                 tester = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(0) = testsegmentarray(0)
-                gearProArray(1) = testsegmentarray(1)
-                gearProArray(2) = testsegmentarray(2)
+                gearProArray(0) = tester(0)
+                gearProArray(1) = tester(1)
+                gearProArray(2) = tester(2)
                 ' Without KK, the closing curve runs from the first FL1 point, over a point on the
                 ' Y axis at 1.1 times its Y value, to the last FL2 point.
                 tester = getPoint(richtungsArray, New Point3D(0, gear.FL1array(0).y * 1.1, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(3) = testsegmentarray(0)
-                gearProArray(4) = testsegmentarray(1)
-                gearProArray(5) = testsegmentarray(2)
+                gearProArray(3) = tester(0)
+                gearProArray(4) = tester(1)
+                gearProArray(5) = tester(2)
                 tester = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(6) = testsegmentarray(0)
-                gearProArray(7) = testsegmentarray(1)
-                gearProArray(8) = testsegmentarray(2)
+                gearProArray(6) = tester(0)
+                gearProArray(7) = tester(1)
+                gearProArray(8) = tester(2)
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
                 ReDim types(gearProArray.Length / 3 - 1)
@@ -1362,15 +1345,13 @@ Module OffsetSplines
 
             Else
                 tester = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(0) = testsegmentarray(0)
-                gearProArray(1) = testsegmentarray(1)
-                gearProArray(2) = testsegmentarray(2)
+                gearProArray(0) = tester(0)
+                gearProArray(1) = tester(1)
+                gearProArray(2) = tester(2)
                 tester = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                testsegmentarray = tester
-                gearProArray(3) = testsegmentarray(0)
-                gearProArray(4) = testsegmentarray(1)
-                gearProArray(5) = testsegmentarray(2)
+                gearProArray(3) = tester(0)
+                gearProArray(4) = tester(1)
+                gearProArray(5) = tester(2)
 
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
