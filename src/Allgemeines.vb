@@ -175,7 +175,7 @@ Module Allgemeines
     Public Function InitLang(ByRef langtype As String) As Boolean
         lang = New language
         ' The language file is read from the plugin's own install folder, not from languagePath.
-        lang.Init(My.Application.Info.DirectoryPath + "\language.csv", langtype)
+        lang.Init(My.Application.Info.DirectoryPath + "\" + LANGFile, langtype)
         Return False
 
     End Function

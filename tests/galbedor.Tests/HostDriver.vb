@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Friend Module HostDriver
 
-    Private ReadOnly settingsFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "eAssistantXML.xml")
+    Private ReadOnly settingsFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, galbedor.INIFile)
     Private ReadOnly shippedSettings As String = File.ReadAllText(settingsFile)
 
     ''' <summary>The shipped settings with the given elements or attributes (XPath, value) changed, written where the add-in reads them.</summary>
