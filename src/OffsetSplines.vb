@@ -1171,7 +1171,7 @@ Module OffsetSplines
         ' is the second KK segment and 5 is the closing curve. Slots 0 and 4 stay Nothing unless
         ' gear.KK is set.
         Dim pointPartsArray(5) As SolidEdgePart.KeyPointCurve
-        Dim tester() As Double
+        Dim mappedPoint() As Double
         Dim p As Integer
         Dim gearProArray(5) As Double
         Dim types() As SolidEdgeConstants.PointTypeConstants
@@ -1183,17 +1183,17 @@ Module OffsetSplines
 
         If gear.KK Then
             ReDim gearProArray(5)
-            tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            mappedPoint = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            gearProArray(0) = tester(0)
-            gearProArray(1) = tester(1)
-            gearProArray(2) = tester(2)
+            gearProArray(0) = mappedPoint(0)
+            gearProArray(1) = mappedPoint(1)
+            gearProArray(2) = mappedPoint(2)
 
-            tester = getPoint(richtungsArray, gear.KK1array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            mappedPoint = getPoint(richtungsArray, gear.KK1array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            gearProArray(3) = tester(0)
-            gearProArray(4) = tester(1)
-            gearProArray(5) = tester(2)
+            gearProArray(3) = mappedPoint(0)
+            gearProArray(4) = mappedPoint(1)
+            gearProArray(5) = mappedPoint(2)
 
             ' anchors, types and keytypes keep their default values; only their length, one entry
             ' per point, has to match the count passed to AddEx. Length is a multiple of 3, so the
@@ -1211,10 +1211,10 @@ Module OffsetSplines
 
 
         For Each FL1point In gear.FL1array
-            tester = getPoint(richtungsArray, FL1point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            gearProArray(p) = tester(0)
-            gearProArray(p + 1) = tester(1)
-            gearProArray(p + 2) = tester(2)
+            mappedPoint = getPoint(richtungsArray, FL1point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            gearProArray(p) = mappedPoint(0)
+            gearProArray(p + 1) = mappedPoint(1)
+            gearProArray(p + 2) = mappedPoint(2)
             p = p + 3
         Next
 
@@ -1228,11 +1228,11 @@ Module OffsetSplines
 
 
         For Each FUpoint In gear.FUarray
-            tester = getPoint(richtungsArray, FUpoint, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            mappedPoint = getPoint(richtungsArray, FUpoint, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            gearProArray(p) = tester(0)
-            gearProArray(p + 1) = tester(1)
-            gearProArray(p + 2) = tester(2)
+            gearProArray(p) = mappedPoint(0)
+            gearProArray(p + 1) = mappedPoint(1)
+            gearProArray(p + 2) = mappedPoint(2)
             p = p + 3
         Next
 
@@ -1246,11 +1246,11 @@ Module OffsetSplines
 
 
         For Each FL2point In gear.FL2array
-            tester = getPoint(richtungsArray, FL2point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            mappedPoint = getPoint(richtungsArray, FL2point, auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
 
-            gearProArray(p) = tester(0)
-            gearProArray(p + 1) = tester(1)
-            gearProArray(p + 2) = tester(2)
+            gearProArray(p) = mappedPoint(0)
+            gearProArray(p + 1) = mappedPoint(1)
+            gearProArray(p + 2) = mappedPoint(2)
             p = p + 3
         Next
 
@@ -1262,14 +1262,14 @@ Module OffsetSplines
         If gear.KK Then
             ReDim gearProArray(5)
             ' KK2array is read from index 1 to index 0, the reverse of KK1array.
-            tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            gearProArray(0) = tester(0)
-            gearProArray(1) = tester(1)
-            gearProArray(2) = tester(2)
-            tester = getPoint(richtungsArray, gear.KK2array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-            gearProArray(3) = tester(0)
-            gearProArray(4) = tester(1)
-            gearProArray(5) = tester(2)
+            mappedPoint = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            gearProArray(0) = mappedPoint(0)
+            gearProArray(1) = mappedPoint(1)
+            gearProArray(2) = mappedPoint(2)
+            mappedPoint = getPoint(richtungsArray, gear.KK2array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+            gearProArray(3) = mappedPoint(0)
+            gearProArray(4) = mappedPoint(1)
+            gearProArray(5) = mappedPoint(2)
 
             ReDim anchors(gearProArray.Length / 3 - 1)
             ReDim types(gearProArray.Length / 3 - 1)
@@ -1279,20 +1279,20 @@ Module OffsetSplines
 
             If gear.z > 0 Then
                 ReDim gearProArray(8)
-                tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(0) = tester(0)
-                gearProArray(1) = tester(1)
-                gearProArray(2) = tester(2)
+                mappedPoint = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(0) = mappedPoint(0)
+                gearProArray(1) = mappedPoint(1)
+                gearProArray(2) = mappedPoint(2)
                 ' The added point on the Y axis of the input frame gives the closing curve a third
                 ' point between the two KK ends.
-                tester = getPoint(richtungsArray, New Point3D(0, gear.d_a * 0.55, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(3) = tester(0)
-                gearProArray(4) = tester(1)
-                gearProArray(5) = tester(2)
-                tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(6) = tester(0)
-                gearProArray(7) = tester(1)
-                gearProArray(8) = tester(2)
+                mappedPoint = getPoint(richtungsArray, New Point3D(0, gear.d_a * 0.55, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(3) = mappedPoint(0)
+                gearProArray(4) = mappedPoint(1)
+                gearProArray(5) = mappedPoint(2)
+                mappedPoint = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(6) = mappedPoint(0)
+                gearProArray(7) = mappedPoint(1)
+                gearProArray(8) = mappedPoint(2)
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
                 ReDim types(gearProArray.Length / 3 - 1)
@@ -1302,15 +1302,15 @@ Module OffsetSplines
             Else
                 ' gearProArray still has the six slots from the KK2 curve, so these two points
                 ' fill it exactly.
-                tester = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(0) = tester(0)
-                gearProArray(1) = tester(1)
-                gearProArray(2) = tester(2)
+                mappedPoint = getPoint(richtungsArray, gear.KK2array(1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(0) = mappedPoint(0)
+                gearProArray(1) = mappedPoint(1)
+                gearProArray(2) = mappedPoint(2)
 
-                tester = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(3) = tester(0)
-                gearProArray(4) = tester(1)
-                gearProArray(5) = tester(2)
+                mappedPoint = getPoint(richtungsArray, gear.KK1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(3) = mappedPoint(0)
+                gearProArray(4) = mappedPoint(1)
+                gearProArray(5) = mappedPoint(2)
 
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
@@ -1323,20 +1323,20 @@ Module OffsetSplines
         Else
             If gear.z > 0 Then
                 ReDim gearProArray(8)
-                tester = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(0) = tester(0)
-                gearProArray(1) = tester(1)
-                gearProArray(2) = tester(2)
+                mappedPoint = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(0) = mappedPoint(0)
+                gearProArray(1) = mappedPoint(1)
+                gearProArray(2) = mappedPoint(2)
                 ' Without KK, the closing curve runs from the first FL1 point, over a point on the
                 ' Y axis at 1.1 times its Y value, to the last FL2 point.
-                tester = getPoint(richtungsArray, New Point3D(0, gear.FL1array(0).y * 1.1, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(3) = tester(0)
-                gearProArray(4) = tester(1)
-                gearProArray(5) = tester(2)
-                tester = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(6) = tester(0)
-                gearProArray(7) = tester(1)
-                gearProArray(8) = tester(2)
+                mappedPoint = getPoint(richtungsArray, New Point3D(0, gear.FL1array(0).y * 1.1, 0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(3) = mappedPoint(0)
+                gearProArray(4) = mappedPoint(1)
+                gearProArray(5) = mappedPoint(2)
+                mappedPoint = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(6) = mappedPoint(0)
+                gearProArray(7) = mappedPoint(1)
+                gearProArray(8) = mappedPoint(2)
 
                 ReDim anchors(gearProArray.Length / 3 - 1)
                 ReDim types(gearProArray.Length / 3 - 1)
@@ -1344,14 +1344,14 @@ Module OffsetSplines
                 pointPartsArray(5) = objdoc.Constructions.KeyPointCurves.AddEx(gearProArray.Length / 3, types, anchors, keytypes, gearProArray, SolidEdgePart.KeypointEndConditionConstants.igRounded, SolidEdgePart.KeypointEndConditionConstants.igRounded)
 
             Else
-                tester = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(0) = tester(0)
-                gearProArray(1) = tester(1)
-                gearProArray(2) = tester(2)
-                tester = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
-                gearProArray(3) = tester(0)
-                gearProArray(4) = tester(1)
-                gearProArray(5) = tester(2)
+                mappedPoint = getPoint(richtungsArray, gear.FL2array(gear.FL2length - 1), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(0) = mappedPoint(0)
+                gearProArray(1) = mappedPoint(1)
+                gearProArray(2) = mappedPoint(2)
+                mappedPoint = getPoint(richtungsArray, gear.FL1array(0), auslauf, helPitch, richtung, prozent, ursprung, rootX, rootY)
+                gearProArray(3) = mappedPoint(0)
+                gearProArray(4) = mappedPoint(1)
+                gearProArray(5) = mappedPoint(2)
 
 
                 ReDim anchors(gearProArray.Length / 3 - 1)

@@ -281,7 +281,7 @@ Public Class SolidKissSE
         Dim CurrentVersion As String = Nothing
         Dim RuntimeLib As String = Nothing
         Dim userProfilePath As String
-        Dim portectedWindowsPath As String
+        Dim protectedWindowsPath As String
         Dim javaDeploymentSettingsPath As String
         Dim javaJVMSettingsPath As String
         Dim properties As Properties
@@ -368,8 +368,8 @@ Public Class SolidKissSE
                 ' as well, javaJVMSettingsPath keeps the nonexistent user path, and the
                 ' File.Exists check below sends the search to the default Cache.json.
                 If Not File.Exists(javaJVMSettingsPath) Then
-                    portectedWindowsPath = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
-                    javaDeploymentSettingsPath = portectedWindowsPath + "\Sun\Java\Deployment\deployment.config"
+                    protectedWindowsPath = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
+                    javaDeploymentSettingsPath = protectedWindowsPath + "\Sun\Java\Deployment\deployment.config"
 
                     If File.Exists(javaDeploymentSettingsPath) Then
                         Try
