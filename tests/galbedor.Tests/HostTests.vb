@@ -1,9 +1,10 @@
 Imports galbedor
 
 ''' <summary>
-''' The host-side jobs, each run through the add-in as the host stand-in drives it.
+''' What the host does with the add-in (register, connect, menus, disconnect), each run through the
+''' add-in as the host stand-in drives it.
 ''' </summary>
-Public Class HostJobsTests
+Public Class HostTests
 
     Private Shared Function Key(ByVal host As SEHost.Host) As Microsoft.Win32.RegistryKey
         Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(host.RegistryKey())
