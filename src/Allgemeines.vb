@@ -184,14 +184,14 @@ Module Allgemeines
     ''' Titles and texts in the current language; the TBK variant has its own.
     ''' </summary>
     Public Sub SetTitles()
-        If Allgemeines.tbkVersion Then
-            Allgemeines.plugInTitle = Allgemeines.lang.getText("title_TBK")
-            Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline_TBK")
-            Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror_TBK")
+        If tbkVersion Then
+            plugInTitle = lang.getText("title_TBK")
+            msgboxHeadline = lang.getText("msg_headline_TBK")
+            readErrorText = lang.getText("txt_readerror_TBK")
         Else
-            Allgemeines.plugInTitle = Allgemeines.lang.getText("title_eAssistant")
-            Allgemeines.msgboxHeadline = Allgemeines.lang.getText("msg_headline")
-            Allgemeines.readErrorText = Allgemeines.lang.getText("txt_readerror")
+            plugInTitle = lang.getText("title_eAssistant")
+            msgboxHeadline = lang.getText("msg_headline")
+            readErrorText = lang.getText("txt_readerror")
         End If
     End Sub
 
